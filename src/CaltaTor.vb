@@ -284,7 +284,7 @@ Partial Module Code_Base
     End Function
 
 
-    Public Sub SystemLog(ByVal Message As String, ByVal IsError As Boolean)
+    Public Sub SystemLog(ByVal Message As String, Optional ByVal IsError As Boolean = False)
         Dim LVItem As ListViewItem
         If GlobalVariables.AllowLogFileWrite = False Then Exit Sub
 

@@ -50,7 +50,7 @@ Partial Module Code_Base
         End If
 
 
-        If UserPermissions_helper_confirmpermission(UserIdentityRecord.LocalUser, ENUM_UserPermissions.CheckOut_Menu, True, False) = False Then
+        If UserPermissions_helper_confirmpermission(UserIdentityRecord.LocalUser, UserPermission.CheckOut_Menu, True, False) = False Then
             Return False
         End If
 
@@ -673,7 +673,7 @@ Partial Module Code_Base
         End If
 
 
-        If UserPermissions_helper_confirmpermission(UserIdentityRecord.LocalUser, ENUM_UserPermissions.Delete_Button, True, False) = False Then
+        If UserPermissions_helper_confirmpermission(UserIdentityRecord.LocalUser, UserPermission.FolderTree_delete_folder_tree, True, False) = False Then
             Exit Sub
         End If
 
@@ -785,7 +785,7 @@ Partial Module Code_Base
             Exit Sub
         End If
 
-        If UserPermissions_helper_confirmpermission(UserIdentityRecord.LocalUser, ENUM_UserPermissions.Upload_To_WWW, True, False) = False Then
+        If UserPermissions_helper_confirmpermission(UserIdentityRecord.LocalUser, UserPermission.Upload_To_WWW, True, False) = False Then
             Form_CaltaTor.Cursor = Cursors.Arrow
             Exit Sub
         End If

@@ -176,7 +176,7 @@ Partial Module Code_Base
         '
         ' Check User Permissions
         '
-        If UserPermissions_helper_confirmpermission(UserIdentityRecord.LocalUser, CaltaTor_PermissionsEnum.Removedocuments, True, False) = False Then Return False
+        If UserPermissions_helper_confirmpermission(UserIdentityRecord.LocalUser, UserPermission.FileOp_file_remove, True, False) = False Then Return False
 
         '
         ' Setup
@@ -647,7 +647,7 @@ Partial Module Code_Base
         '
         ' Log off the server
         '
-        If Workspace_ActiveFilesystemType = CaltaTorFilesystemTypeEnum.WAN_SFTP Then
+        If Workspace_ActiveFilesystemType = FileSystemCommandType.SFTP Then
             ' The SFTP logout runs only when a workspace index is set. Its result in x is not
             ' used.
             If Workspace_Current_Index > 0 Then

@@ -270,7 +270,7 @@ Partial Module Code_Base
         Return errorCode = 32 OrElse errorCode = 33
     End Function
 
-    Public Sub AuditTrailAddEvent(ByVal Action As String, Status As String, Filename As String)
+    Public Sub AuditTrailAddEvent(ByVal Action As String, Status As String, Optional Filename As String = "")
 
         Dim AuditTrailString(5) As String
         AuditTrailString(0) = Now
@@ -354,6 +354,11 @@ Partial Module Code_Base
         CHEAP_Compare_MetaDataContents_VS_DB_WITHREPAIR
         CHEAP_Compare_MetaDataContents_VS_DB_Hash
         CHEAP_Compare_MetaDataContents_VS_DB_Hash_WITHREPAIR
+
+        GivenFileonly
+        Metafileonly
+        MetaFileAndCurrentContentFile
+        MetaFileAndAllContentFiles
     End Enum
 
     Public Function ConsistencyCheck(ByVal allFilesInList As Boolean, ByVal show_messageboxes As Boolean, ByRef res_Repair_flag As Boolean, ByVal deeplevel As ConsistencyCheckAction, tryCache As Boolean) As Boolean

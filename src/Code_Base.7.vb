@@ -618,7 +618,7 @@ Partial Module Code_Base
         If resultCheckFileExistinAllSnippets = False Then
             ' Only for this SFTP filesystem type, a failed snippet search triggers one reconnect
             ' and a second search.
-            If Workspace_ActiveFilesystemType = FileSystem.SFTP_OHNE_WCP_Mount Then
+            If Workspace_ActiveFilesystemType = FileSystemCommandType.SFTP Then
                 Form_InformationPanelSmall.InfoMiniPanel("SFTP re-connect", "...", False, False, True, True, True)
                 resultCheckSftpReconnect = SFTP_File.SFTP_reconnect()
                 If resultCheckSftpReconnect Then

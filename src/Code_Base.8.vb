@@ -224,8 +224,8 @@ Partial Module Code_Base
         GetSetCaltaTorDriveStatistics(True, True)
         Form_CaltaTor.Workspace_ComboBox.Tag = -1
         ' The SFTP component is initialised only for SFTP workspaces.
-        If Workspace_ActiveFilesystemType = FilesystemConnectorType.SFTP Then Demo.CaltaTor_SFTP_InitializeSFTPComponent()
-        LicenseHandling.l(False)
+        If Workspace_ActiveFilesystemType = FileSystemCommandType.SFTP Then Demo.CaltaTor_SFTP_InitializeSFTPComponent()
+        LicenseHandling.License_Active(False)
         LicenseHandling.NewVersionHandling()
         Form_CaltaTor.Show()
         ' With no workspace on record the setup dialog opens, so a first run leads straight into

@@ -7,7 +7,7 @@ Module Code_filewatcher
 	Public Sub fsw1_handler(ByVal PathFile As String, ByVal changetype As String)
 
 		If (Workspace.Workspace_ActiveFilesystemType = _
-		CaltaTor_Version.CaltaTor_SFTP) Then Exit Sub
+		FileSystemCommandType.SFTP) Then Exit Sub
 
 		Dim B_IsError As Boolean = False
 
@@ -45,7 +45,7 @@ Module Code_filewatcher
 
 
 		If (Workspace.Workspace_ActiveFilesystemType = _
-		CaltaTor_Version.CaltaTor_SFTP) Then Exit Sub
+		FileSystemCommandType.SFTP) Then Exit Sub
 
 		'--If DISK
 		If FileAccessController_DirectoryExists( _
@@ -70,7 +70,7 @@ Module Code_filewatcher
 
 
 		If (Workspace.Workspace_ActiveFilesystemType = _
-		CaltaTor_Version.CaltaTor_SFTP) Then Exit Sub
+		FileSystemCommandType.SFTP) Then Exit Sub
 
 		If FileAccessController_DirectoryExists( _
 		Form_CaltaTor.FileSystemWatcher2.Path, _
@@ -90,7 +90,7 @@ Module Code_filewatcher
 
 
 		If (Workspace.Workspace_ActiveFilesystemType = _
-		CaltaTor_Version.CaltaTor_SFTP) Then Exit Sub
+		FileSystemCommandType.SFTP) Then Exit Sub
 
 		If FileAccessController_DirectoryExists(PathFile, Workspace.Workspace_Current_Index) = True Then
 
@@ -123,7 +123,7 @@ Module Code_filewatcher
 		Dim Event_ As Integer
 
 		If (Workspace.Workspace_ActiveFilesystemType = _
-			CaltaTor_Version.CaltaTor_SFTP) Then
+			FileSystemCommandType.SFTP) Then
 			Dim i As Integer = 0
 
 			isReady = False

@@ -37,11 +37,12 @@ Partial Public Class Form_CaltaTor
     ''' Closing runs the workspace exit check first, then asks for confirmation. The workspace is
     ''' left and the app shut down only when the user answers Yes.
     ''' </summary>
-    Private Sub Form1_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
+    Private Sub Form1_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
 
         If Not Workspace_Exit_AskAndPrepare(True) Then
             e.Cancel = True
+            Exit Sub
         End If
 
         ' Button2 (No) is the default, so pressing Enter in this dialog keeps the app open.
@@ -56,7 +57,7 @@ Partial Public Class Form_CaltaTor
         End If
 
     End Sub
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         CaltaTor_Start()
 
     End Sub

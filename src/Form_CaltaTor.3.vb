@@ -231,7 +231,7 @@ Partial Public Class Form_CaltaTor
 
  
     Private Sub LicenseButton_Click(sender As System.Object, e As System.EventArgs) Handles LicenseButton.Click
-        LicenseHandling.LicenseShow(True)
+        LicenseHandling.License_Active(True)
     End Sub
 
     Private Sub GenerateLicense_free_Button_Click(sender As System.Object, e As System.EventArgs) Handles GenerateLicense_free_Button.Click

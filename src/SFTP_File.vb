@@ -552,7 +552,7 @@ Module SFTP_File
         Dim ErrorSet As Boolean = False
 
         ' Reconnecting only applies when the current workspace's active filesystem is SFTP.
-        If Workspace.Workspace_ActiveFilesystemType = SupportedFilesystems.SFTP Then
+        If Workspace.Workspace_ActiveFilesystemType = FileSystemCommandType.SFTP Then
             ' Logout comes before login so that the session is reopened from scratch for the
             ' current workspace.
             SFTP_LoginLogout(False, Workspace.Workspace_Current_Index, ErrorSet)

@@ -1,0 +1,47 @@
+''' <summary>Starts the program's own main form and walks it through the steps a user takes.</summary>
+Public Module Program
+
+    Public ReadOnly Property MainForm As Form_CaltaTor
+        Get
+            Return CaltaTor.My.MyProject.Forms.Form_CaltaTor
+        End Get
+    End Property
+
+    ''' <summary>A user with no settings: nothing stored, nobody logged in, no window open.</summary>
+    Public Sub FreshUser()
+        UI.ClearAnswers()
+        UI.Run(Sub()
+                   For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                       f.Dispose()
+                   Next
+                   CaltaTor.My.MySettings.Default.Reset()
+                   GlobalVariables.CPW_AllowAccess_Status = GlobalVariables.CPW_AllowAccess_Nothing
+                   GlobalVariables.ExitCaltaTor = False
+                   Workspace.Workspace_Current_Index = 0
+               End Sub)
+    End Sub
+
+    Public Sub FillCPW(ByVal f As Form, ByVal user As String, ByVal password As String, ByVal confirmation As String)
+        Dim cpw = CType(f, Form_Password_CPW)
+        cpw.TextBox_Username.Text = user
+        cpw.TextBox_Password.Text = password
+        cpw.TextBox_ConfirmPassword.Text = confirmation
+        cpw.Login_OK.PerformClick()
+    End Sub
+
+    ''' <summary>
+    ''' Shows the main form, whose Load runs the start. A first start answers the zero-knowledge
+    ''' notice with Yes, takes the free version and cancels the workspace set-up's password dialog, unless the test
+    ''' queued other answers first.
+    ''' </summary>
+    Public Sub StartAndLogIn()
+        UI.AnswerBox("CaltaTor®'s 'zero-knowledge-policy' ", "Yes")
+        UI.Answer(Function(f) TypeOf f Is Form_License, Sub(f) UI.Click(f, CType(f, Form_License).ContinueButton.Text))
+        UI.Answer(Function(f) TypeOf f Is Form_Password_DPW, Sub(f) CType(f, Form_Password_DPW).Cancel_Button.PerformClick())
+        UI.Run(Sub()
+                   MainForm.Show()
+                   UI.Pump(300)
+               End Sub)
+        UI.ClearAnswers()
+    End Sub
+End Module

@@ -1,0 +1,127 @@
+Imports System.Threading
+
+''' <summary>
+''' Runs the program's forms on one thread, as the program does, and answers its dialogs: a timer
+''' on that thread looks at the open forms and hands each one that a test waits for to its answer.
+''' </summary>
+Public Module UI
+    Private ReadOnly Work As New System.Collections.Concurrent.BlockingCollection(Of Action)
+    Private UiThread As Thread
+    Private ReadOnly Answers As New List(Of KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form)))
+    Private ReadOnly Answered As New HashSet(Of Form)
+    Public ReadOnly Seen As New List(Of String)
+    Private WithEvents Poll As System.Windows.Forms.Timer
+
+    ''' <summary>Runs the action on the forms' thread and waits for it.</summary>
+    Public Sub Run(ByVal action As Action)
+        If UiThread Is Nothing Then
+            UiThread = New Thread(Sub()
+                                      Poll = New System.Windows.Forms.Timer With {.Interval = 100}
+                                      Poll.Start()
+                                      For Each job In Work.GetConsumingEnumerable()
+                                          job()
+                                      Next
+                                  End Sub)
+            UiThread.IsBackground = True
+            UiThread.SetApartmentState(ApartmentState.STA)
+            UiThread.Start()
+        End If
+        Dim failure As Exception = Nothing
+        Using finished As New ManualResetEventSlim(False)
+            Work.Add(Sub()
+                         Try
+                             action()
+                         Catch ex As Exception
+                             failure = ex
+                         Finally
+                             finished.Set()
+                         End Try
+                     End Sub)
+            If Not finished.Wait(TimeSpan.FromSeconds(90)) Then Throw New TimeoutException("The forms' thread did not finish: " & String.Join(" | ", Seen))
+        End Using
+        If failure IsNot Nothing Then Throw New Exception("On the forms' thread: " & failure.ToString(), failure)
+    End Sub
+
+    ''' <summary>Answers the next form whose title starts with the text.</summary>
+    Public Sub Answer(ByVal title As String, ByVal handler As Action(Of Form))
+        Answer(Function(f) f.Text.StartsWith(title), handler)
+    End Sub
+
+    Public Sub Answer(ByVal match As Func(Of Form, Boolean), ByVal handler As Action(Of Form))
+        SyncLock Answers
+            Answers.Add(New KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form))(match, handler))
+        End SyncLock
+    End Sub
+
+    ''' <summary>Answers the next message box with that title by its button.</summary>
+    Public Sub AnswerBox(ByVal title As String, ByVal button As String)
+        Answer(Function(f) f.Text = title AndAlso f.GetType().Name = "MessageBoxForm", Sub(f) Click(f, button))
+    End Sub
+
+    Public Sub ClearAnswers()
+        SyncLock Answers
+            Answers.Clear()
+        End SyncLock
+        Seen.Clear()
+    End Sub
+
+    Public Function Pending() As Integer
+        SyncLock Answers
+            Return Answers.Count
+        End SyncLock
+    End Function
+
+    Private Sub Poll_Tick(sender As Object, e As EventArgs) Handles Poll.Tick
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            If Not f.Visible OrElse Answered.Contains(f) Then Continue For
+            Dim title As String = f.GetType().Name & ":" & f.Text
+            If Not Seen.Contains(title) Then Seen.Add(title)
+            Dim handler As Action(Of Form) = Nothing
+            SyncLock Answers
+                For i As Integer = 0 To Answers.Count - 1
+                    If Answers(i).Key(f) Then
+                        handler = Answers(i).Value
+                        Answers.RemoveAt(i)
+                        Exit For
+                    End If
+                Next
+            End SyncLock
+            If handler IsNot Nothing Then
+                Answered.Add(f)
+                Poll.Stop()
+                Try
+                    handler(f)
+                Finally
+                    Answered.Remove(f)
+                    Poll.Start()
+                End Try
+                Exit For
+            End If
+        Next
+    End Sub
+
+    ''' <summary>Clicks the button with that text, anywhere in the form.</summary>
+    Public Sub Click(ByVal f As Control, ByVal text As String)
+        Dim b = AllControls(f).OfType(Of Button)().FirstOrDefault(Function(c) c.Text.Replace("&", "") = text)
+        If b Is Nothing Then Throw New InvalidOperationException("No button " & text & " in " & f.Text)
+        b.PerformClick()
+    End Sub
+
+    Public Function AllControls(ByVal parent As Control) As IEnumerable(Of Control)
+        Dim list As New List(Of Control)
+        For Each c As Control In parent.Controls
+            list.Add(c)
+            list.AddRange(AllControls(c))
+        Next
+        Return list
+    End Function
+
+    ''' <summary>Lets the forms' thread handle its messages for a while.</summary>
+    Public Sub Pump(ByVal milliseconds As Integer)
+        Dim until As Date = Now.AddMilliseconds(milliseconds)
+        Do While Now < until
+            Application.DoEvents()
+            Thread.Sleep(20)
+        Loop
+    End Sub
+End Module
