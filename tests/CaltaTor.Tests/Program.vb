@@ -14,7 +14,11 @@ Public Module Program
                    For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
                        f.Dispose()
                    Next
-                   CaltaTor.My.MySettings.Default.Reset()
+                   Dim settings = CaltaTor.My.MySettings.Default
+                   For Each p As System.Configuration.SettingsProperty In settings.Properties
+                       settings(p.Name) = p.DefaultValue
+                   Next
+                   settings.Save()
                    GlobalVariables.CPW_AllowAccess_Status = GlobalVariables.CPW_AllowAccess_Nothing
                    GlobalVariables.ExitCaltaTor = False
                    Workspace.Workspace_Current_Index = 0
