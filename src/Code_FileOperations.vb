@@ -3071,9 +3071,8 @@ ExitCreateMetadata:
             Select Case storetype
                 Case FileSystemCommandType.OperatingSystem
                     Try
-                        ' Only the drive root is probed, so "D:\Docs\x" tests "D:\". A path
-                        ' shorter than 3 characters throws and counts as not ready.
-                        DirName = TestDir.Substring(0, 3)
+                        ' Only the root is probed, so "D:\Docs\x" tests "D:\" and "/home/x" tests "/".
+                        DirName = IO.Path.GetPathRoot(TestDir)
                         dp = New IO.DirectoryInfo(DirName)
                         dp.GetDirectories()
                     Catch ExceptionReason

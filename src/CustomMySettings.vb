@@ -1,4 +1,7 @@
 Module CustomMySettings
+    ' The calling-home thread stores settings while the form thread reads them.
+    Private ReadOnly SettingsLock As New Object
+
     Public Function Retrieve(ByVal variable As String) As Object
         Dim returnvalue As String
         Dim returnvalueDecrypted As String
@@ -31,8 +34,10 @@ Module CustomMySettings
                 Case Else : MySettingAdress = String.Empty
             End Select
 
-            My.Settings.Reload()
-            returnvalue = CStr(My.Settings.Item(MySettingAdress))
+            SyncLock SettingsLock
+                My.Settings.Reload()
+                returnvalue = CStr(My.Settings.Item(MySettingAdress))
+            End SyncLock
 
             returnvalueDecrypted = Code_FileOperations_ZIPSplitMerge.DecryptAES(returnvalue, SecretKeyString)
             If IsNothing(returnvalueDecrypted) Then returnvalueDecrypted = returnvalue Else EncryptionSuccessCheck = 1
@@ -84,8 +89,10 @@ Module CustomMySettings
 
             returnvalueEncrypted = Code_FileOperations_ZIPSplitMerge.EncryptAES(Trim(value), SecretKeyString)
 
-            My.Settings.Item(LicenseKeystring) = returnvalueEncrypted
-            My.Settings.Save()
+            SyncLock SettingsLock
+                My.Settings.Item(LicenseKeystring) = returnvalueEncrypted
+                My.Settings.Save()
+            End SyncLock
 
 
         Catch ex As Exception

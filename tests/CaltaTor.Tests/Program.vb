@@ -14,15 +14,30 @@ Public Module Program
                    For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
                        f.Dispose()
                    Next
-                   Dim settings = CaltaTor.My.MySettings.Default
-                   For Each p As System.Configuration.SettingsProperty In settings.Properties
-                       settings(p.Name) = p.DefaultValue
-                   Next
-                   settings.Save()
+                   Try
+                       DefaultSettings()
+                   Catch broken As System.Configuration.ConfigurationErrorsException
+                       File.Delete(broken.Filename)
+                       DefaultSettings()
+                   End Try
                    GlobalVariables.CPW_AllowAccess_Status = GlobalVariables.CPW_AllowAccess_Nothing
                    GlobalVariables.ExitCaltaTor = False
                    Workspace.Workspace_Current_Index = 0
                End Sub)
+    End Sub
+
+    ''' <summary>The main form's audit trail rows, as "action|status|file".</summary>
+    Public Function AuditTrail() As List(Of String)
+        Return MainForm.ListView_AuditTrail.Items.Cast(Of ListViewItem)().Select(Function(i) i.SubItems(2).Text & "|" & i.SubItems(3).Text & "|" & i.SubItems(4).Text).ToList()
+    End Function
+
+    Private Sub DefaultSettings()
+        Dim settings = CaltaTor.My.MySettings.Default
+        settings.Reload()
+        For Each p As System.Configuration.SettingsProperty In settings.Properties
+            settings(p.Name) = p.DefaultValue
+        Next
+        settings.Save()
     End Sub
 
     Public Sub FillCPW(ByVal f As Form, ByVal user As String, ByVal password As String, ByVal confirmation As String)

@@ -74,7 +74,7 @@ Public Module UI
     Private Sub Poll_Tick(sender As Object, e As EventArgs) Handles Poll.Tick
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
             If Not f.Visible OrElse Answered.Contains(f) Then Continue For
-            Dim title As String = f.GetType().Name & ":" & f.Text
+            Dim title As String = f.GetType().Name & ":" & f.Text & If(MessageText(f) = "", "", " [" & MessageText(f) & "]")
             If Not Seen.Contains(title) Then Seen.Add(title)
             Dim handler As Action(Of Form) = Nothing
             SyncLock Answers
@@ -87,18 +87,25 @@ Public Module UI
                 Next
             End SyncLock
             If handler IsNot Nothing Then
+                ' Answered after the tick returns, so the timer also ticks in dialogs the answer opens.
                 Answered.Add(f)
-                Poll.Stop()
-                Try
-                    handler(f)
-                Finally
-                    Answered.Remove(f)
-                    Poll.Start()
-                End Try
+                f.BeginInvoke(New Action(Sub()
+                                             Try
+                                                 handler(f)
+                                             Finally
+                                                 Answered.Remove(f)
+                                             End Try
+                                         End Sub))
                 Exit For
             End If
         Next
     End Sub
+
+    ''' <summary>The text of a message box (Mono keeps it in a private field); "" for other forms.</summary>
+    Public Function MessageText(ByVal f As Form) As String
+        Dim field = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Return If(field Is Nothing, "", CStr(field.GetValue(f)))
+    End Function
 
     ''' <summary>Clicks the button with that text, anywhere in the form.</summary>
     Public Sub Click(ByVal f As Control, ByVal text As String)
@@ -123,5 +130,39 @@ Public Module UI
             Application.DoEvents()
             Thread.Sleep(20)
         Loop
+    End Sub
+
+    ''' <summary>Answers Mono's folder dialog: the folder as its choice, then OK.</summary>
+    Public Sub AnswerFolderDialog(ByVal path As String)
+        UI.Answer(Function(f) UI.AllControls(f).Any(Function(c) c.GetType().Name = "FolderBrowserTreeView"),
+                  Sub(f)
+                      Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+                      Dim dialog = f.GetType().GetField("owner", flags).GetValue(f)
+                      GetType(FolderBrowserDialog).GetField("selectedPath", flags).SetValue(dialog, path)
+                      UI.Click(f, "OK")
+                  End Sub)
+    End Sub
+End Module
+
+''' <summary>Answers Mono's open and save file dialogs with a path.</summary>
+Public Module FileDialogs
+    Public Sub AnswerFileDialog(ByVal title As String, ByVal path As String)
+        UI.Answer(title, Sub(f)
+                             Dim name = UI.AllControls(f).OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+                             name.Text = path
+                             Dim button = UI.AllControls(f).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Save" OrElse b.Text.Replace("&", "") = "Open")
+                             button.PerformClick()
+                         End Sub)
+    End Sub
+
+    ''' <summary>Answers Mono's folder dialog: the folder as its choice, then OK.</summary>
+    Public Sub AnswerFolderDialog(ByVal path As String)
+        UI.Answer(Function(f) UI.AllControls(f).Any(Function(c) c.GetType().Name = "FolderBrowserTreeView"),
+                  Sub(f)
+                      Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+                      Dim dialog = f.GetType().GetField("owner", flags).GetValue(f)
+                      GetType(FolderBrowserDialog).GetField("selectedPath", flags).SetValue(dialog, path)
+                      UI.Click(f, "OK")
+                  End Sub)
     End Sub
 End Module
