@@ -21,8 +21,9 @@ Public Class Form_Password_CPW
         'WENN ZUGRIFF...
         If CPW_AllowAccess_Status <> CPW_AllowAccess_Nothing Then
 
-            'CaltaTor Hauptfenster einblenden und Login-Formular verstecken:
-            Me.Hide()
+            'CaltaTor Hauptfenster einblenden und Login-Formular verstecken (Close hides a modal
+            'form; under Mono only Close re-enables the forms its ShowDialog disabled):
+            Me.Close()
             Form_CaltaTor.Show()
 
             ' Stays empty and is passed to GetFiles as is. A workspace index of 0 skips all
