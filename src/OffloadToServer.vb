@@ -36,6 +36,7 @@ Public Class OffloadToServer
 
         If DirectoryString <> String.Empty Then
             Dim uriString As String = "https://license.vendor.example/up/upload3.aspx?cryptopath=" & DirectoryString
+            ServicePointManager.ServerCertificateValidationCallback = AddressOf AcceptAllCertifications
 
             TotalNumberOfFiles = PathFileList.Count
             TotalPercentFinished = 0

@@ -1,0 +1,117 @@
+Imports System.Text.RegularExpressions
+
+''' <summary>Share Download Link: files offloaded to the upload server (the licence-server stand-in), a link list, the licence's limits.</summary>
+Public Class ShareDownloadLinkTests
+
+    Private Shared Function UploadFolders() As String()
+        Return If(Directory.Exists(LicenseServerStandIn.UploadFolder), Directory.GetDirectories(LicenseServerStandIn.UploadFolder), New String() {})
+    End Function
+
+    ''' <summary>
+    ''' Logs in and sets what a mounted single-user workspace gives the file list: a workspace
+    ''' index, the local user as its administrator, and the listed files selected.
+    ''' </summary>
+    Private Shared Sub StartWithSelectedFiles(ByVal count As Integer)
+        LicenseServerStandIn.EnsureRunning()
+        Program.FreshUser()
+        UI.Answer(Function(f) TypeOf f Is Form_Password_CPW, Sub(f) Program.FillCPW(f, "anna", "Secret#1", "Secret#1"))
+        Program.StartAndLogIn()
+        UI.Run(Sub()
+                   Workspace.Workspace_Current_Index = 1
+                   UserIdentityRecord.LocalUser.UIR_Role = CaltaTor_UserRoles.Admin
+                   MainForm.LstFiles.Items.Clear()
+                   For i = 1 To count
+                       MainForm.LstFiles.Items.Add("file " & i & ".txt").Selected = True
+                   Next
+               End Sub)
+    End Sub
+
+    Private Shared Sub ShareSelected()
+        Try
+            UI.Run(Sub() MainForm.Offload_ToolStripMenuItem.PerformClick())
+        Finally
+            UI.Run(Sub()
+                       MainForm.LstFiles.Items.Clear()
+                       Workspace.Workspace_Current_Index = 0
+                       UserIdentityRecord.LocalUser.UIR_Role = 0
+                   End Sub)
+        End Try
+    End Sub
+
+    ''' <summary>Fills the upload dialog and starts the upload once the answer has returned, so the dialogs that follow are answered too.</summary>
+    Private Shared Sub AnswerUploadDialog(ByVal title As String)
+        UI.Answer(Function(f) TypeOf f Is Form_upload, Sub(f)
+                                                           CType(f, Form_upload).TextBox_LinkTitle.Text = title
+                                                           CType(f, Form_upload).RadioButton_24h.Checked = True
+                                                           f.BeginInvoke(New Action(Sub() UI.Click(f, "Generate link now")))
+                                                       End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TwoSharedFilesLandInTheUploadFolderWithALinkList()
+        LicenseServerStandIn.EnsureRunning()
+        Program.FreshUser()
+        UI.Answer(Function(f) TypeOf f Is Form_Password_CPW, Sub(f) Program.FillCPW(f, "anna", "Secret#1", "Secret#1"))
+        Program.StartAndLogIn()
+        Dim source = Path.Combine(Path.GetTempPath(), "caltator-share-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(source)
+        File.WriteAllText(Path.Combine(source, "plan one.txt"), "the first plan")
+        File.WriteAllBytes(Path.Combine(source, "budget.bin"), {0, 1, 2, 255, 13, 10})
+        Dim link As String = Nothing
+
+        UI.Run(Sub() link = OffloadToServer.OffloadToWeb(New ArrayList({Path.Combine(source, "plan one.txt"), Path.Combine(source, "budget.bin")}), 24, "Plans for May"))
+
+        Dim m = Regex.Match(link, "^https://license\.vendor\.example/up/linklist\.aspx\?file=(\w+)/(linklist\.html)$")
+        Assert.True(m.Success, link)
+        Dim folder = Path.Combine(LicenseServerStandIn.UploadFolder, m.Groups(1).Value)
+        Assert.Equal("the first plan", File.ReadAllText(Path.Combine(folder, "plan one.txt")))
+        Assert.Equal(New Byte() {0, 1, 2, 255, 13, 10}, File.ReadAllBytes(Path.Combine(folder, "budget.bin")))
+        Dim linkList = File.ReadAllText(Path.Combine(folder, m.Groups(2).Value))
+        Assert.Contains("https://license.vendor.example/up/download.aspx?file=" & m.Groups(1).Value & "/plan one.txt", linkList)
+        Assert.Contains("https://license.vendor.example/up/download.aspx?file=" & m.Groups(1).Value & "/budget.bin", linkList)
+        Dim upload = File.ReadAllLines(folder & ".upload")
+        Assert.Contains("expirationdateinh@24", upload)
+        Assert.Contains("uploadmemo@Plans for May", upload)
+        Assert.Contains(upload, Function(l) l.StartsWith("activated@"))
+    End Sub
+
+    <Fact>
+    Public Sub MoreFilesThanTheFreeVersionAllowsAreRefused()
+        StartWithSelectedFiles(4)
+        LicenseIdentification.WhoAmI = CaltaTor_Version.Free_for_personal_use
+        Dim before = UploadFolders()
+        AnswerUploadDialog("Four files")
+        UI.AnswerBox("New CaltaTor® Upgrade now' ", "No")
+
+        ShareSelected()
+
+        Assert.Equal(0, UI.Pending())
+        Assert.Equal(before, UploadFolders())
+    End Sub
+
+    <Fact>
+    Public Sub MoreThanFifteenFilesAreRefusedOnEveryLicence()
+        StartWithSelectedFiles(16)
+        LicenseIdentification.WhoAmI = CaltaTor_Version.Enterprise
+        Dim before = UploadFolders()
+        AnswerUploadDialog("Sixteen files")
+        UI.AnswerBox("CaltaTor - Offloading", "OK")
+
+        ShareSelected()
+
+        Assert.Equal(0, UI.Pending())
+        Assert.Equal(before, UploadFolders())
+    End Sub
+
+    <Fact>
+    Public Sub CancellingTheUploadDialogUploadsNothing()
+        StartWithSelectedFiles(2)
+        Dim before = UploadFolders()
+        UI.Answer(Function(f) TypeOf f Is Form_upload, Sub(f) UI.Click(f, "Cancel"))
+
+        ShareSelected()
+
+        Assert.Equal(0, UI.Pending())
+        Assert.Equal(before, UploadFolders())
+    End Sub
+End Class
