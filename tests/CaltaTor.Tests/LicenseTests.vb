@@ -23,6 +23,7 @@ Public Class LicenseTests
     Public Sub FreeVersionChosenAtStartRunsAsFree()
         LicenseServerStandIn.EnsureRunning()
         Program.FreshUser()
+        LicenseIdentification.WhoAmI = CaltaTor_Version.Enterprise
         Dim licenceDialogShown As Boolean = False
         UI.Answer(Function(f) TypeOf f Is Form_License, Sub(f)
                                                             licenceDialogShown = True
