@@ -1,7 +1,4 @@
 Module CustomMySettings
-    ' The calling-home thread stores settings while the form thread reads them.
-    Private ReadOnly SettingsLock As New Object
-
     Public Function Retrieve(ByVal variable As String) As Object
         Dim returnvalue As String
         Dim returnvalueDecrypted As String
@@ -34,7 +31,8 @@ Module CustomMySettings
                 Case Else : MySettingAdress = String.Empty
             End Select
 
-            SyncLock SettingsLock
+            ' The calling-home threads store settings while others read them: one at a time.
+            SyncLock My.Settings
                 My.Settings.Reload()
                 returnvalue = CStr(My.Settings.Item(MySettingAdress))
             End SyncLock
@@ -89,7 +87,7 @@ Module CustomMySettings
 
             returnvalueEncrypted = Code_FileOperations_ZIPSplitMerge.EncryptAES(Trim(value), SecretKeyString)
 
-            SyncLock SettingsLock
+            SyncLock My.Settings
                 My.Settings.Item(LicenseKeystring) = returnvalueEncrypted
                 My.Settings.Save()
             End SyncLock
