@@ -23,6 +23,10 @@ Public Module Program
                    GlobalVariables.CPW_AllowAccess_Status = GlobalVariables.CPW_AllowAccess_Nothing
                    GlobalVariables.ExitCaltaTor = False
                    Workspace.Workspace_Current_Index = 0
+                   For Each slots In GetType(Workspace).GetFields().Where(Function(field) field.FieldType.IsArray)
+                       Dim values = CType(slots.GetValue(Nothing), Array)
+                       If values IsNot Nothing Then Array.Clear(values, 0, values.Length)
+                   Next
                End Sub)
     End Sub
 
