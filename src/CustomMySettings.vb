@@ -31,8 +31,11 @@ Module CustomMySettings
                 Case Else : MySettingAdress = String.Empty
             End Select
 
-            My.Settings.Reload()
-            returnvalue = CStr(My.Settings.Item(MySettingAdress))
+            ' The calling-home threads read and write settings too; Mono's settings are not thread-safe.
+            SyncLock My.Settings
+                My.Settings.Reload()
+                returnvalue = CStr(My.Settings.Item(MySettingAdress))
+            End SyncLock
 
             returnvalueDecrypted = Code_FileOperations_ZIPSplitMerge.DecryptAES(returnvalue, SecretKeyString)
             If IsNothing(returnvalueDecrypted) Then returnvalueDecrypted = returnvalue Else EncryptionSuccessCheck = 1
@@ -84,8 +87,10 @@ Module CustomMySettings
 
             returnvalueEncrypted = Code_FileOperations_ZIPSplitMerge.EncryptAES(Trim(value), SecretKeyString)
 
-            My.Settings.Item(LicenseKeystring) = returnvalueEncrypted
-            My.Settings.Save()
+            SyncLock My.Settings
+                My.Settings.Item(LicenseKeystring) = returnvalueEncrypted
+                My.Settings.Save()
+            End SyncLock
 
 
         Catch ex As Exception
