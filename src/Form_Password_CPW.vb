@@ -22,7 +22,7 @@ Public Class Form_Password_CPW
         If CPW_AllowAccess_Status <> CPW_AllowAccess_Nothing Then
 
             'CaltaTor Hauptfenster einblenden und Login-Formular verstecken:
-            Me.Hide()
+            Me.Close()
             Form_CaltaTor.Show()
 
             ' Stays empty and is passed to GetFiles as is. A workspace index of 0 skips all
