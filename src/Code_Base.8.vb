@@ -166,8 +166,9 @@ Partial Module Code_Base
         Dim sha As New System.Security.Cryptography.SHA1CryptoServiceProvider
 
         ' Instances are matched by process name only, so any other process with the same
-        ' executable name counts.
-        If Process.GetProcessesByName(Process.GetCurrentProcess.ProcessName).Length > 1 Then
+        ' executable name counts. Mono gives only its own process the program's name and names
+        ' the others it runs mono-sgen; of those, the ones whose command line names this file count.
+        If Process.GetProcessesByName(Process.GetCurrentProcess.ProcessName).Length + Process.GetProcessesByName("mono-sgen").Count(AddressOf RunsThisProgram) > 1 Then
             MessageBox.Show("Another Instance of CaltaTor is already running. Only operate one Instance at a time.", "Multiple Instances of CaltaTor detected", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Application.Exit()
         End If
@@ -237,6 +238,15 @@ Partial Module Code_Base
 
 
     End Sub
+
+    ''' <summary>Whether another process runs this program's file, read from its command line (Linux).</summary>
+    Private Function RunsThisProgram(ByVal OtherProcess As Process) As Boolean
+        Try
+            Return IO.File.ReadAllText("/proc/" & OtherProcess.Id & "/cmdline").Split(ChrW(0)).Any(Function(Argument) IO.Path.GetFileName(Argument) = IO.Path.GetFileName(System.Reflection.Assembly.GetExecutingAssembly().Location))
+        Catch
+            Return False
+        End Try
+    End Function
 
 #End Region
 
