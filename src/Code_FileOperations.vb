@@ -2758,6 +2758,9 @@ ExitCreateMetadata:
 
                             fileIcon = Icon.FromHandle(shellFileInfo.hIcon)
                             fileBitmap = fileIcon.ToBitmap
+                            ' The icon handle from SHGetFileInfo must be released; ToBitmap has already
+                            ' copied the image.
+                            DestroyIcon(shellFileInfo.hIcon)
                             If fileIcon.Size.IsEmpty Then
                                 info = 0
                             End If
@@ -2786,9 +2789,6 @@ ExitCreateMetadata:
                     Filename = IO.Path.GetFileName(filepathfilename)
                     itm5 = Form_CaltaTor.LstFiles.Items.Add(Filename, info)
                     itm5.Tag = filepathfilename
-                    ' The icon handle from SHGetFileInfo must be released; ToBitmap has already
-                    ' copied the image.
-                    DestroyIcon(shellFileInfo.hIcon)
 
                 End If
             Next

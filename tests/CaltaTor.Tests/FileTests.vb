@@ -1,0 +1,101 @@
+Imports System.Collections.Specialized
+
+''' <summary>Files in a mounted single-user local workspace: add, list, open, check in, history, copy, rename, delete, folders.</summary>
+Public Class FileTests
+
+    ''' <summary>A new user with a new local workspace, mounted, in a temp folder; returns that folder.</summary>
+    Friend Shared Function Mounted() As String
+        Program.FreshUser()
+        Dim root = Path.Combine(Path.GetTempPath(), "ct-" & Guid.NewGuid().ToString("N").Substring(0, 6))
+        Directory.CreateDirectory(root)
+        UI.Answer(Function(f) TypeOf f Is Form_Password_CPW, Sub(f) Program.FillCPW(f, "anna", "Secret-1", "Secret-1"))
+        UI.AnswerBox("CaltaTor®'s 'zero-knowledge-policy' ", "Yes")
+        UI.Answer(Function(f) TypeOf f Is Form_License, Sub(f) UI.Click(f, CType(f, Form_License).ContinueButton.Text))
+        UI.Answer(Function(f) TypeOf f Is Form_Password_DPW, Sub(f)
+                                                                 Dim d = CType(f, Form_Password_DPW)
+                                                                 d.TextBox_workspacename.Text = "Private"
+                                                                 d.TextBox_Password.Text = "Wsp-pass1"
+                                                                 d.TextBox_Password2.Text = "Wsp-pass1"
+                                                                 FileDialogs.AnswerFolderDialog(root)
+                                                                 d.SelectDrive_Button.PerformClick()
+                                                                 d.Login_OK.PerformClick()
+                                                             End Sub)
+        FileDialogs.AnswerFileDialog("CaltaTor - Save the Workspace File", Path.Combine(root, "Private.CaltaTor"))
+        Try
+            UI.Run(Sub()
+                       Program.MainForm.Show()
+                       UI.Pump(500)
+                   End Sub)
+        Finally
+            UI.ClearAnswers()
+        End Try
+        Assert.True(Workspace.Workspace_Current_Index > 0)
+        Return root
+    End Function
+
+    ''' <summary>Plain files with the given names and texts in a new folder outside the workspace.</summary>
+    Friend Shared Function Sources(root As String, ParamArray nameText() As String) As String()
+        Dim dir = Path.Combine(root, "source " & Guid.NewGuid().ToString("N").Substring(0, 4))
+        Directory.CreateDirectory(dir)
+        Dim list As New List(Of String)
+        For i = 0 To nameText.Length - 1 Step 2
+            list.Add(Path.Combine(dir, nameText(i)))
+            File.WriteAllText(list.Last, nameText(i + 1))
+        Next
+        Return list.ToArray()
+    End Function
+
+    ''' <summary>Drops the paths on the file list (or the tree) as Explorer would.</summary>
+    Friend Shared Sub Drop(onTree As Boolean, ParamArray paths() As String)
+        Dim data As New DataObject()
+        Dim list As New StringCollection()
+        list.AddRange(paths)
+        data.SetFileDropList(list)
+        Dim args As New DragEventArgs(data, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy)
+        Dim handler = GetType(Form_CaltaTor).GetMethod(If(onTree, "Tv1_DragDrop", "LstFiles_DragDrop"), Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        handler.Invoke(Program.MainForm, {Program.MainForm, args})
+    End Sub
+
+    ''' <summary>Selects the tree's root node, so the file list shows the top folder.</summary>
+    Friend Shared Sub SelectRoot()
+        Dim tree = Program.MainForm.Tv1
+        tree.SelectedNode = Nothing
+        tree.SelectedNode = tree.Nodes(0)
+    End Sub
+
+    Friend Shared Function Listed() As List(Of String)
+        Return Program.MainForm.LstFiles.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToList()
+    End Function
+
+    <Fact>
+    Public Sub AddFilesByDropAndList()
+        Dim root = Mounted()
+        Dim files = Sources(root, "first note.txt", "alpha beta gamma", "second plan.txt", "the plan, second")
+        Dim shown As List(Of String) = Nothing
+        UI.Run(Sub()
+                   SelectRoot()
+                   Drop(False, files)
+                   UI.Pump(300)
+                   SelectRoot()
+                   shown = Listed()
+               End Sub)
+        Assert.Equal({"first note.txt", "second plan.txt"}, shown.OrderBy(Function(s) s).ToArray())
+        ' Metadata parts: D1 holds A and B, D2 A and C, D3 B and C; content parts likewise, under a random name.
+        Dim index = Workspace.Workspace_Current_Index
+        Dim stores = {Workspace.WS_CaltaTor_FragmentDirectory1(index), Workspace.WS_CaltaTor_FragmentDirectory2(index), Workspace.WS_CaltaTor_FragmentDirectory3(index)}
+        Dim parts = {"AB", "AC", "BC"}
+        For n = 0 To 2
+            For Each name In {"first note.txt", "second plan.txt"}
+                For Each part In parts(n)
+                    Dim meta = Path.Combine(stores(n), name & ".CaltaTorxM" & part)
+                    Assert.True(File.Exists(meta), meta)
+                    Assert.DoesNotContain("Version", File.ReadAllText(meta))
+                Next
+            Next
+            For Each part In parts(n)
+                Assert.Equal(2, Directory.GetFiles(stores(n), "*.CaltaTorxC" & part).Length)
+            Next
+        Next
+        Assert.DoesNotContain(Directory.GetFiles(stores(0)), Function(f) File.ReadAllText(f).Contains("alpha beta"))
+    End Sub
+End Class
