@@ -33,6 +33,21 @@ Public Class FileTests
         Return root
     End Function
 
+    ''' <summary>
+    ''' The system's opener for this process: an xdg-open first in PATH that appends the path it is
+    ''' given to a file (returned), so no editor starts.
+    ''' </summary>
+    Friend Shared Function Opener() As String
+        Dim dir = Path.Combine(Path.GetTempPath(), "ct-opener")
+        Dim opened = Path.Combine(dir, "opened.txt")
+        Directory.CreateDirectory(dir)
+        File.WriteAllText(Path.Combine(dir, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" >> """ & opened & """" & vbLf)
+        Process.Start("chmod", "+x """ & Path.Combine(dir, "xdg-open") & """").WaitForExit()
+        If Not Environment.GetEnvironmentVariable("PATH").StartsWith(dir) Then Environment.SetEnvironmentVariable("PATH", dir & ":" & Environment.GetEnvironmentVariable("PATH"))
+        File.Delete(opened)
+        Return opened
+    End Function
+
     ''' <summary>Plain files with the given names and texts in a new folder outside the workspace.</summary>
     Friend Shared Function Sources(root As String, ParamArray nameText() As String) As String()
         Dim dir = Path.Combine(root, "source " & Guid.NewGuid().ToString("N").Substring(0, 4))
@@ -62,6 +77,32 @@ Public Class FileTests
         tree.SelectedNode = Nothing
         tree.SelectedNode = tree.Nodes(0)
     End Sub
+
+    ''' <summary>Presses a key on a control of the main form (its KeyUp handler, as the form joins it).</summary>
+    Friend Shared Sub Key(handler As String, keys As Keys)
+        Dim method = GetType(Form_CaltaTor).GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        method.Invoke(Program.MainForm, {Program.MainForm, New KeyEventArgs(keys)})
+    End Sub
+
+    ''' <summary>Selects the listed files with these names, and only them.</summary>
+    Friend Shared Sub SelectFiles(ParamArray names() As String)
+        For Each item As ListViewItem In Program.MainForm.LstFiles.Items
+            item.Selected = names.Contains(item.Text)
+        Next
+    End Sub
+
+    ''' <summary>A workspace holding the two files; returns the workspace's folder.</summary>
+    Friend Shared Function MountedWithFiles(ParamArray nameText() As String) As String
+        Dim root = Mounted()
+        Dim files = Sources(root, nameText)
+        UI.Run(Sub()
+                   SelectRoot()
+                   Drop(False, files)
+                   UI.Pump(200)
+                   SelectRoot()
+               End Sub)
+        Return root
+    End Function
 
     Friend Shared Function Listed() As List(Of String)
         Return Program.MainForm.LstFiles.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToList()
@@ -97,5 +138,80 @@ Public Class FileTests
             Next
         Next
         Assert.DoesNotContain(Directory.GetFiles(stores(0)), Function(f) File.ReadAllText(f).Contains("alpha beta"))
+    End Sub
+
+    ''' <summary>Selects the file and shows its details (Return in the file list); returns the version shown.</summary>
+    Friend Shared Function Details(name As String) As String
+        SelectRoot()
+        SelectFiles(name)
+        Key("LstFiles_KeyUp", Keys.Return)
+        Return Program.MainForm.FileVersion_Label.Text
+    End Function
+
+    Friend Shared Function CheckedOut() As List(Of String)
+        Return Program.MainForm.ListView_CheckOutDocuments.Items.Cast(Of ListViewItem)().Select(Function(i) i.SubItems(1).Text).ToList()
+    End Function
+
+    <Fact>
+    Public Sub CheckOutThenCheckInAsNewVersion()
+        MountedWithFiles("report one.txt", "first text", "report two.txt", "other text")
+        Dim opened = Opener()
+        Dim working = Path.Combine(GlobalVariables.CaltaTorLocalTempWorkingDirectory, "report one.txt")
+        Dim out As List(Of String) = Nothing
+        Dim version As String = Nothing
+        UI.Run(Sub()
+                   version = Details("report one.txt")
+                   Key("LstFiles_KeyUp", Keys.Control Or Keys.O)
+                   out = CheckedOut()
+               End Sub)
+        Assert.Equal("1", version)
+        Assert.Equal({"report one.txt"}, out)
+        Assert.Equal("first text", File.ReadAllText(working))
+        Assert.Equal(working, File.ReadAllText(opened).Trim())
+        File.WriteAllText(working, "first text, changed")
+        UI.Run(Sub()
+                   Program.MainForm.TabControl_Files.SelectedTab = Program.MainForm.TabControl_Files.TabPages("TabPageAllFiles")
+                   SelectFiles("report one.txt")
+                   Key("LstFiles_KeyUp", Keys.Control Or Keys.I)
+                   out = CheckedOut()
+                   version = Details("report one.txt")
+               End Sub)
+        Assert.Empty(out)
+        Assert.Equal("2", version)
+        Assert.False(File.Exists(working))
+        ' Opened again, the new version's text comes out.
+        UI.Run(Sub()
+                   SelectFiles("report one.txt")
+                   Key("LstFiles_KeyUp", Keys.Control Or Keys.O)
+               End Sub)
+        Assert.Equal("first text, changed", File.ReadAllText(working))
+    End Sub
+
+    <Fact>
+    Public Sub CancelCheckOutDropsCopyAndLock()
+        Dim root = MountedWithFiles("memo a.txt", "memo a", "memo b.txt", "memo b")
+        Opener()
+        Dim working = Path.Combine(GlobalVariables.CaltaTorLocalTempWorkingDirectory, "memo b.txt")
+        Dim out As List(Of String) = Nothing
+        UI.Run(Sub()
+                   SelectRoot()
+                   SelectFiles("memo a.txt")
+                   Key("LstFiles_KeyUp", Keys.Control Or Keys.O)
+                   SelectFiles("memo b.txt")
+                   Key("LstFiles_KeyUp", Keys.Control Or Keys.O)
+                   out = CheckedOut()
+               End Sub)
+        Assert.Equal({"memo a.txt", "memo b.txt"}, out.OrderBy(Function(s) s).ToArray())
+        Assert.True(File.Exists(working))
+        Dim locks = Path.Combine(Workspace.WS_CaltaTor_FragmentDirectory1(Workspace.Workspace_Current_Index), ".CaltaTor.Checkout")
+        Assert.NotEmpty(Directory.GetFiles(locks))
+        UI.Run(Sub()
+                   SelectFiles("memo b.txt")
+                   Key("LstFiles_KeyUp", Keys.Control Or Keys.Q)
+                   out = CheckedOut()
+               End Sub)
+        Assert.Equal({"memo a.txt"}, out)
+        Assert.False(File.Exists(working))
+        Assert.Single(Directory.GetFiles(locks))
     End Sub
 End Class
