@@ -88,6 +88,7 @@ Public Class FileTests
     Friend Shared Sub SelectFiles(ParamArray names() As String)
         For Each item As ListViewItem In Program.MainForm.LstFiles.Items
             item.Selected = names.Contains(item.Text)
+            If item.Selected Then item.Focused = True
         Next
     End Sub
 
@@ -213,5 +214,48 @@ Public Class FileTests
         Assert.Equal({"memo a.txt"}, out)
         Assert.False(File.Exists(working))
         Assert.Single(Directory.GetFiles(locks))
+    End Sub
+
+    ''' <summary>Checks the file out, writes the text into the working copy and checks it in.</summary>
+    Friend Shared Sub NewVersion(name As String, text As String)
+        UI.Run(Sub()
+                   Details(name)
+                   Key("LstFiles_KeyUp", Keys.Control Or Keys.O)
+                   File.WriteAllText(Path.Combine(GlobalVariables.CaltaTorLocalTempWorkingDirectory, name), text)
+                   SelectFiles(name)
+                   Key("LstFiles_KeyUp", Keys.Control Or Keys.I)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub HistoryListsVersionsAndRestoresOne()
+        MountedWithFiles("story board.txt", "draft one", "cast list.txt", "cast")
+        Opener()
+        NewVersion("story board.txt", "draft two")
+        Dim rows As List(Of String) = Nothing
+        UI.Answer(Function(f) TypeOf f Is Form_FileHistory, Sub(f)
+                                                                 Dim h = CType(f, Form_FileHistory)
+                                                                 rows = h.ListView_Versions.Items.Cast(Of ListViewItem)().Select(Function(i) String.Join("|", i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(x) x.Text))).ToList()
+                                                                 Dim oldest = h.ListView_Versions.Items.Cast(Of ListViewItem)().First(Function(i) i.Text.StartsWith("1"))
+                                                                 oldest.Selected = True
+                                                                 oldest.Focused = True
+                                                                 h.Restore_Version_ToolStripMenuItem.PerformClick()
+                                                             End Sub)
+        Dim version As String = Nothing
+        UI.Run(Sub()
+                   Details("story board.txt")
+                   Program.MainForm.FileHistory_ToolStripMenuItem.PerformClick()
+                   version = Details("story board.txt")
+               End Sub)
+        Assert.Equal(2, rows.Count)
+        Assert.StartsWith("1:", rows(0))
+        Assert.StartsWith("2:", rows(1))
+        Assert.Equal("3", version)
+        Dim working = Path.Combine(GlobalVariables.CaltaTorLocalTempWorkingDirectory, "story board.txt")
+        UI.Run(Sub()
+                   SelectFiles("story board.txt")
+                   Key("LstFiles_KeyUp", Keys.Control Or Keys.O)
+               End Sub)
+        Assert.Equal("draft one", File.ReadAllText(working))
     End Sub
 End Class
