@@ -258,4 +258,63 @@ Public Class FileTests
                End Sub)
         Assert.Equal("draft one", File.ReadAllText(working))
     End Sub
+
+    ''' <summary>Answers Visual Basic's InputBox with that title by the text and OK.</summary>
+    Friend Shared Sub AnswerInput(title As String, text As String)
+        UI.Answer(title, Sub(f)
+                             UI.AllControls(f).OfType(Of TextBox)().First().Text = text
+                             UI.Click(f, "OK")
+                         End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub CopyPasteAndDuplicate()
+        MountedWithFiles("budget plan.txt", "budget", "team notes.txt", "notes")
+        Opener()
+        Dim shown As List(Of String) = Nothing
+        UI.Run(Sub()
+                   Details("budget plan.txt")
+                   Key("LstFiles_KeyUp", Keys.Control Or Keys.C)
+                   Key("LstFiles_KeyUp", Keys.Control Or Keys.V)
+                   Details("team notes.txt")
+                   Key("LstFiles_KeyUp", Keys.Control Or Keys.U)
+                   SelectRoot()
+                   shown = Listed()
+               End Sub)
+        Assert.Equal(4, shown.Count)
+        Dim copy = shown.First(Function(n) n.StartsWith("budget plan") AndAlso n <> "budget plan.txt")
+        Dim duplicate = shown.First(Function(n) n.StartsWith("team notes") AndAlso n <> "team notes.txt")
+        Dim working = Path.Combine(GlobalVariables.CaltaTorLocalTempWorkingDirectory, copy)
+        UI.Run(Sub()
+                   Details(copy)
+                   Key("LstFiles_KeyUp", Keys.Control Or Keys.O)
+                   Details(duplicate)
+                   Key("LstFiles_KeyUp", Keys.Control Or Keys.O)
+               End Sub)
+        Assert.Equal("budget", File.ReadAllText(working))
+        Assert.Equal("notes", File.ReadAllText(Path.Combine(GlobalVariables.CaltaTorLocalTempWorkingDirectory, duplicate)))
+    End Sub
+
+    <Fact>
+    Public Sub RenameAndDelete()
+        MountedWithFiles("old name.txt", "kept text", "gone soon.txt", "bye")
+        AnswerInput("CaltaTor - File rename", "new name.txt")
+        UI.AnswerBox("CaltaTor - Delete a file", "Yes")
+        Dim shown As List(Of String) = Nothing
+        UI.Run(Sub()
+                   Details("old name.txt")
+                   Key("LstFiles_KeyUp", Keys.F2)
+                   Details("gone soon.txt")
+                   Key("LstFiles_KeyUp", Keys.Delete)
+                   SelectRoot()
+                   shown = Listed()
+               End Sub)
+        Assert.Equal({"new name.txt"}, shown)
+        Dim index = Workspace.Workspace_Current_Index
+        For Each folder In {Workspace.WS_CaltaTor_FragmentDirectory1(index), Workspace.WS_CaltaTor_FragmentDirectory2(index), Workspace.WS_CaltaTor_FragmentDirectory3(index)}
+            Assert.Equal(2, Directory.GetFiles(folder, "new name.txt.CaltaTorxM*").Length)
+            Assert.Empty(Directory.GetFiles(folder, "gone soon.txt*"))
+            Assert.Equal(2, Directory.GetFiles(folder, "*.CaltaTorxC*").Length)
+        Next
+    End Sub
 End Class
