@@ -317,4 +317,65 @@ Public Class FileTests
             Assert.Equal(2, Directory.GetFiles(folder, "*.CaltaTorxC*").Length)
         Next
     End Sub
+
+    ''' <summary>A folder outside the workspace holding the files (relative paths) with their own names as text.</summary>
+    Friend Shared Function SourceFolder(root As String, name As String, ParamArray files() As String) As String
+        Dim dir = Path.Combine(root, "src" & Guid.NewGuid().ToString("N").Substring(0, 4), name)
+        For Each f In files
+            Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(dir, f)))
+            File.WriteAllText(Path.Combine(dir, f), f)
+        Next
+        Return dir
+    End Function
+
+    ''' <summary>Expands the tree and selects the folder node at that path of names.</summary>
+    Friend Shared Sub SelectFolder(ParamArray names() As String)
+        Dim tree = Program.MainForm.Tv1
+        Dim node = tree.Nodes(0)
+        For Each name In names
+            node.Collapse()
+            node.Expand()
+            node = node.Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = name)
+        Next
+        tree.SelectedNode = node
+    End Sub
+
+    ''' <summary>The names of the subfolders the tree shows at that path of names.</summary>
+    Friend Shared Function Folders(ParamArray names() As String) As List(Of String)
+        Dim node = Program.MainForm.Tv1.Nodes(0)
+        node.Collapse()
+        node.Expand()
+        For Each name In names
+            node = node.Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = name)
+            node.Collapse()
+            node.Expand()
+        Next
+        Return node.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text).Where(Function(t) t <> "").ToList()
+    End Function
+
+    <Fact>
+    Public Sub AddFoldersByMenuAndDrop()
+        Dim root = Mounted()
+        Dim project = SourceFolder(root, "Project Files", "a one.txt", Path.Combine("Sub Dir", "b two.txt"))
+        Dim archive = SourceFolder(root, "Archive Box", "c three.txt", "d four.txt")
+        FileDialogs.AnswerFolderDialog(project)
+        Dim top As List(Of String) = Nothing, inProject As List(Of String) = Nothing, inSub As List(Of String) = Nothing, inArchive As List(Of String) = Nothing
+        UI.Run(Sub()
+                   SelectRoot()
+                   Program.MainForm.AddFolder.PerformClick()
+                   SelectRoot()
+                   Drop(True, archive)
+                   top = Folders()
+                   SelectFolder("Project Files")
+                   inProject = Listed()
+                   SelectFolder("Project Files", "Sub Dir")
+                   inSub = Listed()
+                   SelectFolder("Archive Box")
+                   inArchive = Listed()
+               End Sub)
+        Assert.Equal({"Archive Box", "Project Files"}, top.OrderBy(Function(n) n).ToArray())
+        Assert.Equal({"a one.txt"}, inProject)
+        Assert.Equal({"b two.txt"}, inSub)
+        Assert.Equal({"c three.txt", "d four.txt"}, inArchive.OrderBy(Function(n) n).ToArray())
+    End Sub
 End Class
