@@ -342,7 +342,7 @@ Partial Module Code_Base
 
                 ' Each location's own root is stripped, so the three lists hold comparable
                 ' relative paths for the Union.
-                outputlist(i) = Replace(outputlist(i), GlobalVariables.CaltaTorDirectory1 & "\", String.Empty)
+                outputlist(i) = Replace(outputlist(i), GlobalVariables.CaltaTorDirectory1 & IO.Path.DirectorySeparatorChar, String.Empty)
 
 
             End If
@@ -366,7 +366,7 @@ Partial Module Code_Base
                 End If
 
 
-                fileListDrive2(i) = Replace(fileListDrive2(i), GlobalVariables.CaltaTorDirectory2 & "\", String.Empty)
+                fileListDrive2(i) = Replace(fileListDrive2(i), GlobalVariables.CaltaTorDirectory2 & IO.Path.DirectorySeparatorChar, String.Empty)
 
             End If
         Next
@@ -391,7 +391,7 @@ Partial Module Code_Base
                 End If
 
 
-                fileListDrive3(i) = Replace(fileListDrive3(i), GlobalVariables.CaltaTorDirectory3 & "\", String.Empty)
+                fileListDrive3(i) = Replace(fileListDrive3(i), GlobalVariables.CaltaTorDirectory3 & IO.Path.DirectorySeparatorChar, String.Empty)
 
             End If
         Next

@@ -378,4 +378,45 @@ Public Class FileTests
         Assert.Equal({"b two.txt"}, inSub)
         Assert.Equal({"c three.txt", "d four.txt"}, inArchive.OrderBy(Function(n) n).ToArray())
     End Sub
+
+    ''' <summary>A workspace holding folders "Project Files" (two files) and "Archive Box" (one file).</summary>
+    Friend Shared Function MountedWithFolders() As String
+        Dim root = Mounted()
+        Dim project = SourceFolder(root, "Project Files", "a one.txt", "b two.txt")
+        Dim archive = SourceFolder(root, "Archive Box", "c three.txt")
+        UI.Run(Sub()
+                   SelectRoot()
+                   Drop(True, project, archive)
+               End Sub)
+        Return root
+    End Function
+
+    <Fact>
+    Public Sub FolderRenameMoveAndDelete()
+        MountedWithFolders()
+        AnswerInput("CaltaTor - Folder rename", "Project Renamed")
+        UI.AnswerBox("CaltaTor - Delete a directory", "Yes")
+        Dim afterRename As List(Of String) = Nothing, inArchive As List(Of String) = Nothing, moved As List(Of String) = Nothing, afterDelete As List(Of String) = Nothing
+        UI.Run(Sub()
+                   SelectFolder("Project Files")
+                   Program.MainForm.RenameDirectoryToolStripMenuItem1.PerformClick()
+                   afterRename = Folders()
+                   SelectFolder("Project Renamed")
+                   Program.MainForm.CutFolder_ToolStripMenuItem.PerformClick()
+                   SelectFolder("Archive Box")
+                   Program.MainForm.PasteFolder_ToolStripMenuItem.PerformClick()
+                   inArchive = Folders("Archive Box")
+                   SelectFolder("Archive Box", "Project Renamed")
+                   moved = Listed()
+                   SelectFolder("Archive Box")
+                   Program.MainForm.Directory_Delete_ToolStripMenuItem.PerformClick()
+                   afterDelete = Folders()
+               End Sub)
+        Assert.Equal({"Archive Box", "Project Renamed"}, afterRename.OrderBy(Function(n) n).ToArray())
+        Assert.Equal({"Project Renamed"}, inArchive)
+        Assert.Equal({"a one.txt", "b two.txt"}, moved.OrderBy(Function(n) n).ToArray())
+        Assert.Empty(afterDelete)
+        Dim index = Workspace.Workspace_Current_Index
+        Assert.False(Directory.Exists(Path.Combine(Workspace.WS_CaltaTor_FragmentDirectory2(index), "Archive Box")))
+    End Sub
 End Class
