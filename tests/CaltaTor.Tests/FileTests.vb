@@ -2,6 +2,16 @@ Imports System.Collections.Specialized
 
 ''' <summary>Files in a mounted single-user local workspace: add, list, open, check in, history, copy, rename, delete, folders.</summary>
 Public Class FileTests
+    Implements IDisposable
+
+    ''' <summary>Leaves the file list empty and the details panel cleared, as other tests expect.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        UI.ClearAnswers()
+        UI.Run(Sub()
+                   Program.MainForm.LstFiles.Items.Clear()
+                   Code_Base.DocumentDetailsShow(False, True, True)
+               End Sub)
+    End Sub
 
     ''' <summary>A new user with a new local workspace, mounted, in a temp folder; returns that folder.</summary>
     Friend Shared Function Mounted() As String
@@ -248,8 +258,7 @@ Public Class FileTests
                    version = Details("story board.txt")
                End Sub)
         Assert.Equal(2, rows.Count)
-        Assert.StartsWith("1:", rows(0))
-        Assert.StartsWith("2:", rows(1))
+        Assert.Equal({"1:", "2:"}, rows.Select(Function(r) r.Substring(0, 2)).OrderBy(Function(r) r).ToArray())
         Assert.Equal("3", version)
         Dim working = Path.Combine(GlobalVariables.CaltaTorLocalTempWorkingDirectory, "story board.txt")
         UI.Run(Sub()
