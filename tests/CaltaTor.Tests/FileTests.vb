@@ -89,6 +89,12 @@ Public Class FileTests
     End Sub
 
     ''' <summary>Presses a key on a control of the main form (its KeyUp handler, as the form joins it).</summary>
+    ''' <summary>Runs a click handler of the main form (a button on a tab not shown cannot be clicked).</summary>
+    Friend Shared Sub Handler(name As String, Optional args As EventArgs = Nothing)
+        Dim method = GetType(Form_CaltaTor).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        method.Invoke(Program.MainForm, {Program.MainForm, If(args, EventArgs.Empty)})
+    End Sub
+
     Friend Shared Sub Key(handler As String, keys As Keys)
         Dim method = GetType(Form_CaltaTor).GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
         method.Invoke(Program.MainForm, {Program.MainForm, New KeyEventArgs(keys)})
@@ -427,5 +433,34 @@ Public Class FileTests
         Assert.Empty(afterDelete)
         Dim index = Workspace.Workspace_Current_Index
         Assert.False(Directory.Exists(Path.Combine(Workspace.WS_CaltaTor_FragmentDirectory2(index), "Archive Box")))
+    End Sub
+
+    <Fact>
+    Public Sub BackupWritesNewestVersionsAndIsRefusedWhileCheckedOut()
+        Dim root = MountedWithFiles("plan a.txt", "plan, first", "plan b.txt", "plan b")
+        Opener()
+        NewVersion("plan a.txt", "plan, second")
+        Dim target = Path.Combine(root, "backup target")
+        Directory.CreateDirectory(target)
+        UI.AnswerBox("CaltaTor - Backup", "OK")
+        UI.Run(Sub()
+                   Details("plan b.txt")
+                   Key("LstFiles_KeyUp", Keys.Control Or Keys.O)
+                   Handler("Backup_Button_Click")
+               End Sub)
+        Assert.Equal(0, UI.Pending())
+        Assert.Empty(Directory.GetFileSystemEntries(target))
+        FileDialogs.AnswerFolderDialog(target)
+        UI.Run(Sub()
+                   Details("plan b.txt")
+                   Key("LstFiles_KeyUp", Keys.Control Or Keys.Q)
+                   Handler("Backup_Button_Click")
+               End Sub)
+        ' The free version keeps the two newest versions of each file, each named with its version.
+        Dim written = Directory.GetFiles(target, "*", SearchOption.AllDirectories).ToDictionary(Function(f) Path.GetFileName(f), Function(f) File.ReadAllText(f))
+        Assert.Equal(3, written.Count)
+        Assert.Equal("plan, first", written("plan a Version 1.txt"))
+        Assert.Equal("plan, second", written("plan a Version 2.txt"))
+        Assert.Equal("plan b", written("plan b Version 1.txt"))
     End Sub
 End Class
