@@ -463,4 +463,40 @@ Public Class FileTests
         Assert.Equal("plan, second", written("plan a Version 2.txt"))
         Assert.Equal("plan b", written("plan b Version 1.txt"))
     End Sub
+
+    ''' <summary>Drops the paths on a picture of the Tools tab by its DragDrop handler.</summary>
+    Friend Shared Sub DropOn(name As String, ParamArray paths() As String)
+        Dim data As New DataObject()
+        Dim list As New StringCollection()
+        list.AddRange(paths)
+        data.SetFileDropList(list)
+        Handler(name, New DragEventArgs(data, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy))
+    End Sub
+
+    <Fact>
+    Public Sub ToolsShowMD5AndWipeFiles()
+        Dim root = Mounted()
+        Dim files = Sources(root, "hash me.txt", "some text to hash", "wipe one.txt", "secret one", "wipe two.txt", "secret two")
+        Dim expected As String
+        Using md5 = System.Security.Cryptography.MD5.Create()
+            expected = BitConverter.ToString(md5.ComputeHash(File.ReadAllBytes(files(0))))
+        End Using
+        Dim message As String = Nothing, clip As String = Nothing
+        UI.Answer(Function(f) f.Text = "CaltaTor - MD5", Sub(f)
+                                                              message = UI.MessageText(f)
+                                                              UI.Click(f, "OK")
+                                                          End Sub)
+        UI.AnswerBox("CaltaTor - Wipe Files", "Yes")
+        UI.Run(Sub()
+                   DropOn("PictureBoxMD5_DragDrop", files(0))
+                   clip = Clipboard.GetText()
+                   DropOn("PictureBox_NukeFile_DragDrop", files(1), files(2))
+               End Sub)
+        Assert.StartsWith("MD5 = " & expected, message)
+        Assert.Equal(expected, clip)
+        Assert.Equal(0, UI.Pending())
+        Assert.False(File.Exists(files(1)))
+        Assert.False(File.Exists(files(2)))
+        Assert.True(File.Exists(files(0)))
+    End Sub
 End Class
