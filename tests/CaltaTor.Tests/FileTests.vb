@@ -499,4 +499,36 @@ Public Class FileTests
         Assert.False(File.Exists(files(2)))
         Assert.True(File.Exists(files(0)))
     End Sub
+
+    <Fact>
+    Public Sub SearchListsMatchesAndDoubleClickSelectsOne()
+        Dim root = Mounted()
+        Dim files = Sources(root, "report one.txt", "1", "summary.txt", "s")
+        Dim folder = SourceFolder(root, "Docs Folder", "report three.txt", "notes.txt")
+        Dim found As List(Of String) = Nothing, oneLetter As List(Of String) = Nothing
+        Dim selectedFolder As String = Nothing, selectedFiles As List(Of String) = Nothing
+        UI.Run(Sub()
+                   SelectRoot()
+                   Drop(False, files)
+                   SelectRoot()
+                   Drop(True, folder)
+                   Program.MainForm.TabControl_Files.SelectedTab = Program.MainForm.TabPageSearch
+                   Dim search = Program.MainForm.FileSearch_TextBox
+                   search.Text = "r"
+                   UI.Pump(1500)
+                   oneLetter = Program.MainForm.LstFilesSearch.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToList()
+                   search.Text = "REP"
+                   UI.Pump(1500)
+                   found = Program.MainForm.LstFilesSearch.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToList()
+                   Program.MainForm.LstFilesSearch.Items.Cast(Of ListViewItem)().First(Function(i) i.Text.Contains("three")).Selected = True
+                   Handler("LstFilesSearch_MouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0))
+                   selectedFolder = Program.MainForm.Tv1.SelectedNode.Text
+                   selectedFiles = Program.MainForm.LstFiles.SelectedItems.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToList()
+                   Program.MainForm.TabControl_Files.SelectedTab = Program.MainForm.TabPageAllFiles
+               End Sub)
+        Assert.Empty(oneLetter)
+        Assert.Equal({Path.Combine("Docs Folder", "report three.txt"), "report one.txt"}, found.OrderBy(Function(n) n).ToArray())
+        Assert.Equal("Docs Folder", selectedFolder)
+        Assert.Equal({"report three.txt"}, selectedFiles)
+    End Sub
 End Class
