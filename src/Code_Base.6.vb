@@ -529,11 +529,11 @@ Partial Module Code_Base
 
                                 'New way
                                 For j = 0 To xmlDoc.DocumentElement.ChildNodes.Count - 1
-                                    localfilename = xmlDoc.DocumentElement.ChildNodes(j).Attributes.Item("FilenameOfDocument").Value
-                                    Version = xmlDoc.DocumentElement.ChildNodes(j).Attributes.Item("Version").Value
+                                    localfilename = xmlDoc.DocumentElement.ChildNodes(j).Attributes.ItemOf("FilenameOfDocument").Value
+                                    Version = xmlDoc.DocumentElement.ChildNodes(j).Attributes.ItemOf("Version").Value
 
-                                    datestring = xmlDoc.DocumentElement.ChildNodes(j).Attributes.Item("Date_checkin").Value
-                                    Owner = xmlDoc.DocumentElement.ChildNodes(j).Attributes.Item("Owner").Value
+                                    datestring = xmlDoc.DocumentElement.ChildNodes(j).Attributes.ItemOf("Date_checkin").Value
+                                    Owner = xmlDoc.DocumentElement.ChildNodes(j).Attributes.ItemOf("Owner").Value
 
                                     CurrentVersionHistory.FileName = localfilename
                                     CurrentVersionHistory.Version = Version

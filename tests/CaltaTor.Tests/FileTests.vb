@@ -531,4 +531,32 @@ Public Class FileTests
         Assert.Equal("Docs Folder", selectedFolder)
         Assert.Equal({"report three.txt"}, selectedFiles)
     End Sub
+
+    <Fact>
+    Public Sub DropFileAndFolderToDesktop()
+        Dim root = Mounted()
+        Dim files = Sources(root, "desk note.txt", "on the desk", "stay here.txt", "stays")
+        Dim folder = SourceFolder(root, "Desk Folder", "inner one.txt", "inner two.txt")
+        Dim desktop = Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory)
+        If Directory.Exists(desktop) Then Directory.Delete(desktop, True)
+        Directory.CreateDirectory(desktop)
+        Dim shown As List(Of String) = Nothing
+        UI.Run(Sub()
+                   SelectRoot()
+                   Drop(False, files)
+                   SelectRoot()
+                   Drop(True, folder)
+                   Details("desk note.txt")
+                   Key("LstFiles_KeyUp", Keys.Control Or Keys.D)
+                   SelectFolder("Desk Folder")
+                   Program.MainForm.DropFolderToDesktop.PerformClick()
+                   shown = CheckedOut()
+               End Sub)
+        Dim written = Directory.GetFiles(desktop, "*", SearchOption.AllDirectories)
+        Assert.Equal("on the desk", File.ReadAllText(Path.Combine(desktop, "desk note.txt")))
+        Assert.Empty(shown)
+        Assert.Equal(3, written.Length)
+        Assert.Equal("inner one.txt", File.ReadAllText(written.Single(Function(f) Path.GetFileName(f).StartsWith("inner one"))))
+        Assert.Equal("inner two.txt", File.ReadAllText(written.Single(Function(f) Path.GetFileName(f).StartsWith("inner two"))))
+    End Sub
 End Class
