@@ -271,7 +271,7 @@ Partial Module Code_Base
             ' second part is rooted. Example: source "C:\Docs\a\b.pdf" with root "C:\Docs" gives
             ' "\a\b.pdf", then "a\b.pdf", then with target "X" it gives "X\a\b.pdf".
             If SourcePathFileRelative.Length > 0 Then
-                If SourcePathFileRelative(0) = "\" Then SourcePathFileRelative = SourcePathFileRelative.Remove(0, 1)
+                If SourcePathFileRelative(0) = IO.Path.DirectorySeparatorChar Then SourcePathFileRelative = SourcePathFileRelative.Remove(0, 1)
             End If
             ' Add RootOfTarget to Pathfile{ rel-target }, eg \x\y\z\document.pdf -> a\b\c\x\y\z\document.pdf
             SourcePathFileRelative = IO.Path.Combine(RootOfTarget, SourcePathFileRelative)

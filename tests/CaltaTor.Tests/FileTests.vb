@@ -559,4 +559,56 @@ Public Class FileTests
         Assert.Equal("inner one.txt", File.ReadAllText(written.Single(Function(f) Path.GetFileName(f).StartsWith("inner one"))))
         Assert.Equal("inner two.txt", File.ReadAllText(written.Single(Function(f) Path.GetFileName(f).StartsWith("inner two"))))
     End Sub
+
+    ''' <summary>The stored text of a top-folder file: opened, read and the check-out cancelled.</summary>
+    Friend Shared Function StoredText(name As String) As String
+        Dim text As String = Nothing
+        UI.Run(Sub()
+                   Details(name)
+                   Key("LstFiles_KeyUp", Keys.Control Or Keys.O)
+                   text = File.ReadAllText(Path.Combine(GlobalVariables.CaltaTorLocalTempWorkingDirectory, name))
+                   SelectFiles(name)
+                   Key("LstFiles_KeyUp", Keys.Control Or Keys.Q)
+               End Sub)
+        Return text
+    End Function
+
+    <Fact>
+    Public Sub AddingAnExistingNameAsksKeepOverwriteOrCancel()
+        Dim root = MountedWithFiles("same name.txt", "old text", "other file.txt", "other")
+        Opener()
+        Dim newer = Sources(root, "same name.txt", "new text", "fresh one.txt", "fresh")
+        Dim question As String = Nothing
+        UI.Answer(Function(f) f.Text = "CaltaTor - Delete Files?", Sub(f)
+                                                                        question = UI.MessageText(f)
+                                                                        UI.Click(f, "Yes")
+                                                                    End Sub)
+        Dim shown As List(Of String) = Nothing
+        UI.Run(Sub()
+                   SelectRoot()
+                   Drop(False, newer)
+                   SelectRoot()
+                   shown = Listed()
+               End Sub)
+        Assert.Contains("same name.txt", question)
+        Assert.Equal({"fresh one.txt", "other file.txt", "same name.txt"}, shown.OrderBy(Function(n) n).ToArray())
+        Assert.Equal("old text", StoredText("same name.txt"))
+        ' No overwrites the stored file.
+        UI.AnswerBox("CaltaTor - Delete Files?", "No")
+        UI.Run(Sub()
+                   SelectRoot()
+                   Drop(False, newer(0))
+               End Sub)
+        Assert.Equal(0, UI.Pending())
+        Assert.Equal("new text", StoredText("same name.txt"))
+        ' Cancel leaves it as it is.
+        File.WriteAllText(newer(0), "third text")
+        UI.AnswerBox("CaltaTor - Delete Files?", "Cancel")
+        UI.Run(Sub()
+                   SelectRoot()
+                   Drop(False, newer(0))
+               End Sub)
+        Assert.Equal(0, UI.Pending())
+        Assert.Equal("new text", StoredText("same name.txt"))
+    End Sub
 End Class
