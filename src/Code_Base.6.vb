@@ -182,7 +182,7 @@ Partial Module Code_Base
 
             If addfile = True Then
                 extension = System.IO.Path.GetExtension(list(i))
-                filename = Replace(list(i), ReferenceDirectory & "\", String.Empty)
+                filename = Replace(list(i), ReferenceDirectory & IO.Path.DirectorySeparatorChar, String.Empty)
                 ' Keeps only the first 17 characters (the length of ".CaltaTor.Checkout") so a flag
                 ' file name can be matched by its prefix.
                 filename = Microsoft.VisualBasic.Left(filename, ".CaltaTor.Checkout".Length)
@@ -202,7 +202,7 @@ Partial Module Code_Base
 
             If addfile = True Then
 
-                list(i) = Replace(list(i), ReferenceDirectory & "\", String.Empty)
+                list(i) = Replace(list(i), ReferenceDirectory & IO.Path.DirectorySeparatorChar, String.Empty)
                 line = list(i)
 
 
