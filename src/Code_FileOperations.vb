@@ -1035,7 +1035,7 @@ Public Module Code_FileOperations
         Dim ready As Boolean
         Dim avgAccessTime As Long
 
-        Dim storetype As FileSystemCommandType = FAC.GetStorageTypeAndNicePath(SpeedPath, DriveNr, Workspace.Workspace_Current_Index)
+        Dim storetype As FileSystemCommandType = FAC.GetStorageTypeAndNicePath(SpeedPath, (DriveNr), Workspace.Workspace_Current_Index)
         Select Case storetype
             Case (FileSystemCommandType.SFTP And DoItQuickAndDirty) 'for SFTP: if drive is online true; if drive offline true
                 ready = Demo.CaltaTor_SFTP_AreWeOnline(DriveNr, Workspace.Workspace_Current_Index)
