@@ -37,11 +37,14 @@ Public Module Program
 
     Private Sub DefaultSettings()
         Dim settings = CaltaTor.My.MySettings.Default
-        settings.Reload()
-        For Each p As System.Configuration.SettingsProperty In settings.Properties
-            settings(p.Name) = p.DefaultValue
-        Next
-        settings.Save()
+        ' The program's calling-home threads may still be storing: take their lock.
+        SyncLock settings
+            settings.Reload()
+            For Each p As System.Configuration.SettingsProperty In settings.Properties
+                settings(p.Name) = p.DefaultValue
+            Next
+            settings.Save()
+        End SyncLock
     End Sub
 
     Public Sub FillCPW(ByVal f As Form, ByVal user As String, ByVal password As String, ByVal confirmation As String)
