@@ -428,6 +428,7 @@ Public Module Code_FileOperations
                 newFileName = RandomFileNameFunctionCount(sourcefilename, newFileName, IO.Path.Combine(CaltaTorDirectory1, droptargetRel))
                 Dim tempMetadatafilenamePath As String = IO.Path.Combine(GlobalVariables.CaltaTorLocalTempWorkingDirectory, droptargetRel, newFileName)
                 Dim tmpMeta As Xml.XmlDocument = Nothing
+                IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(tempMetadatafilenamePath))
                 FilenameSpecified = Metadata_Write_lowlevel(tempMetadatafilenamePath, tmpMeta, LatestReadFilename, DocumentFilenameLocaltemp, False, False, workspaceID)
             End If
             If FilenameSpecified = True And FilenameApproved = True Then

@@ -611,4 +611,28 @@ Public Class FileTests
         Assert.Equal(0, UI.Pending())
         Assert.Equal("new text", StoredText("same name.txt"))
     End Sub
+
+    <Fact>
+    Public Sub PasteIntoARenamedFolderKeepsTheText()
+        MountedWithFolders()
+        Opener()
+        ' A renamed folder has no folder of its name in the temporary working folder yet.
+        AnswerInput("CaltaTor - Folder rename", "Archive Renamed")
+        Dim inArchive As List(Of String) = Nothing
+        UI.Run(Sub()
+                   SelectFolder("Archive Box")
+                   Program.MainForm.RenameDirectoryToolStripMenuItem1.PerformClick()
+                   SelectFolder("Project Files")
+                   SelectFiles("a one.txt")
+                   Key("LstFiles_KeyUp", Keys.Control Or Keys.C)
+                   SelectFolder("Archive Renamed")
+                   Key("LstFiles_KeyUp", Keys.Control Or Keys.V)
+                   SelectFolder("Archive Renamed")
+                   inArchive = Listed()
+                   SelectFiles("a one.txt")
+                   Key("LstFiles_KeyUp", Keys.Control Or Keys.O)
+               End Sub)
+        Assert.Equal({"a one.txt", "c three.txt"}, inArchive.OrderBy(Function(n) n).ToArray())
+        Assert.Equal("a one.txt", File.ReadAllText(Path.Combine(GlobalVariables.CaltaTorLocalTempWorkingDirectory, "Archive Renamed", "a one.txt")))
+    End Sub
 End Class
