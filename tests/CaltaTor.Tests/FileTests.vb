@@ -129,15 +129,19 @@ Public Class FileTests
     Public Sub AddFilesByDropAndList()
         Dim root = Mounted()
         Dim files = Sources(root, "first note.txt", "alpha beta gamma", "second plan.txt", "the plan, second")
-        Dim shown As List(Of String) = Nothing
+        Dim shown As List(Of String) = Nothing, version As String = Nothing, owner As String = Nothing
         UI.Run(Sub()
                    SelectRoot()
                    Drop(False, files)
                    UI.Pump(300)
                    SelectRoot()
                    shown = Listed()
+                   version = Details("second plan.txt")
+                   owner = Program.MainForm.FileStatus_Owner_Label.Text
                End Sub)
         Assert.Equal({"first note.txt", "second plan.txt"}, shown.OrderBy(Function(s) s).ToArray())
+        Assert.Equal("1", version)
+        Assert.Equal("anna", owner)
         ' Metadata parts: D1 holds A and B, D2 A and C, D3 B and C; content parts likewise, under a random name.
         Dim index = Workspace.Workspace_Current_Index
         Dim stores = {Workspace.WS_CaltaTor_FragmentDirectory1(index), Workspace.WS_CaltaTor_FragmentDirectory2(index), Workspace.WS_CaltaTor_FragmentDirectory3(index)}
@@ -634,5 +638,46 @@ Public Class FileTests
                End Sub)
         Assert.Equal({"a one.txt", "c three.txt"}, inArchive.OrderBy(Function(n) n).ToArray())
         Assert.Equal("a one.txt", File.ReadAllText(Path.Combine(GlobalVariables.CaltaTorLocalTempWorkingDirectory, "Archive Renamed", "a one.txt")))
+    End Sub
+
+    <Fact>
+    Public Sub DeletingACheckedOutFileIsRefused()
+        MountedWithFiles("in use.txt", "busy", "idle file.txt", "idle")
+        Opener()
+        UI.AnswerBox("CaltaTor - Delete a file", "OK")
+        Dim shown As List(Of String) = Nothing
+        UI.Run(Sub()
+                   Details("in use.txt")
+                   Key("LstFiles_KeyUp", Keys.Control Or Keys.O)
+                   Details("in use.txt")
+                   Key("LstFiles_KeyUp", Keys.Delete)
+                   SelectRoot()
+                   shown = Listed()
+               End Sub)
+        Assert.Equal(0, UI.Pending())
+        Assert.Contains(UI.Seen, Function(s) s.Contains("The document is checked-out"))
+        Assert.Equal({"idle file.txt", "in use.txt"}, shown.OrderBy(Function(n) n).ToArray())
+        Dim store = Workspace.WS_CaltaTor_FragmentDirectory3(Workspace.Workspace_Current_Index)
+        Assert.Equal(2, Directory.GetFiles(store, "in use.txt.CaltaTorxM*").Length)
+    End Sub
+
+    <Fact>
+    Public Sub RenamingToATakenNameAsksAgain()
+        MountedWithFiles("first.txt", "one", "second.txt", "two")
+        AnswerInput("CaltaTor - File rename", "second.txt")
+        UI.Answer(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso UI.MessageText(f).StartsWith("This Filename exists already"),
+                  Sub(f)
+                      AnswerInput("CaltaTor - File rename", "third.txt")
+                      UI.Click(f, "OK")
+                  End Sub)
+        Dim shown As List(Of String) = Nothing
+        UI.Run(Sub()
+                   Details("first.txt")
+                   Key("LstFiles_KeyUp", Keys.F2)
+                   SelectRoot()
+                   shown = Listed()
+               End Sub)
+        Assert.Equal(0, UI.Pending())
+        Assert.Equal({"second.txt", "third.txt"}, shown.OrderBy(Function(n) n).ToArray())
     End Sub
 End Class
