@@ -191,10 +191,13 @@ Public Class FileTests
         Assert.Equal(working, File.ReadAllText(opened).Trim())
         File.WriteAllText(working, "first text, changed")
         UI.Run(Sub()
-                   Program.MainForm.TabControl_Files.SelectedTab = Program.MainForm.TabControl_Files.TabPages("TabPageAllFiles")
-                   SelectFiles("report one.txt")
-                   Key("LstFiles_KeyUp", Keys.Control Or Keys.I)
+                   ' Checked in from the "Files checked out" tab.
+                   Dim tabs = Program.MainForm.TabControl_Files
+                   tabs.SelectedTab = Program.MainForm.TabPageFilesCheckedOut
+                   Program.MainForm.ListView_CheckOutDocuments.Items(0).Selected = True
+                   Key("ListView_CheckOutDocuments_KeyUp", Keys.Control Or Keys.I)
                    out = CheckedOut()
+                   tabs.SelectedTab = Program.MainForm.TabPageAllFiles
                    version = Details("report one.txt")
                End Sub)
         Assert.Empty(out)
@@ -219,7 +222,7 @@ Public Class FileTests
                    SelectFiles("memo a.txt")
                    Key("LstFiles_KeyUp", Keys.Control Or Keys.O)
                    SelectFiles("memo b.txt")
-                   Key("LstFiles_KeyUp", Keys.Control Or Keys.O)
+                   Handler("LstFiles_DoubleClick")
                    out = CheckedOut()
                End Sub)
         Assert.Equal({"memo a.txt", "memo b.txt"}, out.OrderBy(Function(s) s).ToArray())
@@ -228,7 +231,7 @@ Public Class FileTests
         Assert.NotEmpty(Directory.GetFiles(locks))
         UI.Run(Sub()
                    SelectFiles("memo b.txt")
-                   Key("LstFiles_KeyUp", Keys.Control Or Keys.Q)
+                   Program.MainForm.ContextMenu_CheckOut.PerformClick()
                    out = CheckedOut()
                End Sub)
         Assert.Equal({"memo a.txt"}, out)
