@@ -301,7 +301,7 @@ Partial Module Code_Base
         ' This strips one leading backslash so the result is relative. Example: root C:\R1 and
         ' path C:\R1\Docs\a.txt give \Docs\a.txt, then Docs\a.txt.
         If GetRelativePath.Length > 0 Then
-            If GetRelativePath.Chars(0) = "\" Then
+            If GetRelativePath.Chars(0) = IO.Path.DirectorySeparatorChar Then
                 GetRelativePath = GetRelativePath.Remove(0, 1)
             End If
         End If

@@ -3268,7 +3268,7 @@ ExitCreateMetadata:
         ' "C:\in" gives "sub", and the target becomes "sub\a.txt".
         pathSource = Replace(pathSource, RootOfSource, String.Empty)
         If Not pathSource = String.Empty Then
-            If pathSource(0) = "\" Then pathSource = pathSource.Remove(0, 1)
+            If pathSource(0) = IO.Path.DirectorySeparatorChar Then pathSource = pathSource.Remove(0, 1)
         End If
         CaltaTorRelTarget = IO.Path.Combine(pathSource, filenameonlySource)
         Dim singlestring As String = String.Empty

@@ -399,6 +399,9 @@ Public Class FileTests
         Assert.Equal({"a one.txt"}, inProject)
         Assert.Equal({"b two.txt"}, inSub)
         Assert.Equal({"c three.txt", "d four.txt"}, inArchive.OrderBy(Function(n) n).ToArray())
+        ' The plain copies are staged in the temporary working folder only, never beside the file system's root.
+        Assert.False(Directory.Exists(Path.Combine(Path.GetPathRoot(project), "Project Files")))
+        Assert.False(Directory.Exists(Path.Combine(Path.GetPathRoot(project), "Archive Box")))
     End Sub
 
     ''' <summary>A workspace holding folders "Project Files" (two files) and "Archive Box" (one file).</summary>
@@ -641,6 +644,8 @@ Public Class FileTests
                End Sub)
         Assert.Equal({"a one.txt", "c three.txt"}, inArchive.OrderBy(Function(n) n).ToArray())
         Assert.Equal("a one.txt", File.ReadAllText(Path.Combine(GlobalVariables.CaltaTorLocalTempWorkingDirectory, "Archive Renamed", "a one.txt")))
+        ' The parts are joined in the temporary working folder, never beside the file system's root.
+        Assert.False(Directory.Exists(Path.Combine(Path.GetPathRoot(GlobalVariables.CaltaTorLocalTempWorkingDirectory), "Archive Renamed")))
     End Sub
 
     <Fact>
