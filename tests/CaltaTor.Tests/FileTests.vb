@@ -1,6 +1,6 @@
 Imports System.Collections.Specialized
 
-''' <summary>Files in a mounted single-user local workspace: add, list, open, check in, history, copy, rename, delete, folders.</summary>
+''' <summary>Files in a mounted single-user local workspace: add, list, search, open, check in, history, copy, rename, delete, folders, desktop, backup, tools.</summary>
 Public Class FileTests
     Implements IDisposable
 
@@ -48,7 +48,7 @@ Public Class FileTests
     ''' given to a file (returned), so no editor starts.
     ''' </summary>
     Friend Shared Function Opener() As String
-        Dim dir = Path.Combine(Path.GetTempPath(), "ct-opener")
+        Dim dir = Path.Combine(Path.GetTempPath(), "ct-opener-" & Process.GetCurrentProcess().Id)
         Dim opened = Path.Combine(dir, "opened.txt")
         Directory.CreateDirectory(dir)
         File.WriteAllText(Path.Combine(dir, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" >> """ & opened & """" & vbLf)
@@ -108,7 +108,7 @@ Public Class FileTests
         Next
     End Sub
 
-    ''' <summary>A workspace holding the two files; returns the workspace's folder.</summary>
+    ''' <summary>A mounted workspace holding these files (name, text, ...) in its top folder; returns its folder.</summary>
     Friend Shared Function MountedWithFiles(ParamArray nameText() As String) As String
         Dim root = Mounted()
         Dim files = Sources(root, nameText)
@@ -213,7 +213,7 @@ Public Class FileTests
 
     <Fact>
     Public Sub CancelCheckOutDropsCopyAndLock()
-        Dim root = MountedWithFiles("memo a.txt", "memo a", "memo b.txt", "memo b")
+        MountedWithFiles("memo a.txt", "memo a", "memo b.txt", "memo b")
         Opener()
         Dim working = Path.Combine(GlobalVariables.CaltaTorLocalTempWorkingDirectory, "memo b.txt")
         Dim out As List(Of String) = Nothing
@@ -547,9 +547,11 @@ Public Class FileTests
         Dim root = Mounted()
         Dim files = Sources(root, "desk note.txt", "on the desk", "stay here.txt", "stays")
         Dim folder = SourceFolder(root, "Desk Folder", "inner one.txt", "inner two.txt")
-        Dim desktop = Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory)
-        If Directory.Exists(desktop) Then Directory.Delete(desktop, True)
+        ' The user's desktop folder, as Mono finds it, is a new folder of this test.
+        Dim desktop = Path.Combine(root, "Desktop")
         Directory.CreateDirectory(desktop)
+        Environment.SetEnvironmentVariable("XDG_DESKTOP_DIR", desktop)
+        Assert.Equal(desktop, Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory))
         Dim shown As List(Of String) = Nothing
         UI.Run(Sub()
                    SelectRoot()
