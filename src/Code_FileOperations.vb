@@ -428,6 +428,7 @@ Public Module Code_FileOperations
                 newFileName = RandomFileNameFunctionCount(sourcefilename, newFileName, IO.Path.Combine(CaltaTorDirectory1, droptargetRel))
                 Dim tempMetadatafilenamePath As String = IO.Path.Combine(GlobalVariables.CaltaTorLocalTempWorkingDirectory, droptargetRel, newFileName)
                 Dim tmpMeta As Xml.XmlDocument = Nothing
+                IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(tempMetadatafilenamePath))
                 FilenameSpecified = Metadata_Write_lowlevel(tempMetadatafilenamePath, tmpMeta, LatestReadFilename, DocumentFilenameLocaltemp, False, False, workspaceID)
             End If
             If FilenameSpecified = True And FilenameApproved = True Then
@@ -3267,7 +3268,7 @@ ExitCreateMetadata:
         ' "C:\in" gives "sub", and the target becomes "sub\a.txt".
         pathSource = Replace(pathSource, RootOfSource, String.Empty)
         If Not pathSource = String.Empty Then
-            If pathSource(0) = "\" Then pathSource = pathSource.Remove(0, 1)
+            If pathSource(0) = IO.Path.DirectorySeparatorChar Then pathSource = pathSource.Remove(0, 1)
         End If
         CaltaTorRelTarget = IO.Path.Combine(pathSource, filenameonlySource)
         Dim singlestring As String = String.Empty

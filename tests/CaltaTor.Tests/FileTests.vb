@@ -1,6 +1,6 @@
 Imports System.Collections.Specialized
 
-''' <summary>Files in a mounted single-user local workspace: add, list, open, check in, history, copy, rename, delete, folders.</summary>
+''' <summary>Files in a mounted single-user local workspace: add, list, search, open, check in, history, copy, rename, delete, folders, desktop, backup, tools.</summary>
 Public Class FileTests
     Implements IDisposable
 
@@ -48,7 +48,7 @@ Public Class FileTests
     ''' given to a file (returned), so no editor starts.
     ''' </summary>
     Friend Shared Function Opener() As String
-        Dim dir = Path.Combine(Path.GetTempPath(), "ct-opener")
+        Dim dir = Path.Combine(Path.GetTempPath(), "ct-opener-" & Process.GetCurrentProcess().Id)
         Dim opened = Path.Combine(dir, "opened.txt")
         Directory.CreateDirectory(dir)
         File.WriteAllText(Path.Combine(dir, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" >> """ & opened & """" & vbLf)
@@ -108,7 +108,7 @@ Public Class FileTests
         Next
     End Sub
 
-    ''' <summary>A workspace holding the two files; returns the workspace's folder.</summary>
+    ''' <summary>A mounted workspace holding these files (name, text, ...) in its top folder; returns its folder.</summary>
     Friend Shared Function MountedWithFiles(ParamArray nameText() As String) As String
         Dim root = Mounted()
         Dim files = Sources(root, nameText)
@@ -129,15 +129,19 @@ Public Class FileTests
     Public Sub AddFilesByDropAndList()
         Dim root = Mounted()
         Dim files = Sources(root, "first note.txt", "alpha beta gamma", "second plan.txt", "the plan, second")
-        Dim shown As List(Of String) = Nothing
+        Dim shown As List(Of String) = Nothing, version As String = Nothing, owner As String = Nothing
         UI.Run(Sub()
                    SelectRoot()
                    Drop(False, files)
                    UI.Pump(300)
                    SelectRoot()
                    shown = Listed()
+                   version = Details("second plan.txt")
+                   owner = Program.MainForm.FileStatus_Owner_Label.Text
                End Sub)
         Assert.Equal({"first note.txt", "second plan.txt"}, shown.OrderBy(Function(s) s).ToArray())
+        Assert.Equal("1", version)
+        Assert.Equal("anna", owner)
         ' Metadata parts: D1 holds A and B, D2 A and C, D3 B and C; content parts likewise, under a random name.
         Dim index = Workspace.Workspace_Current_Index
         Dim stores = {Workspace.WS_CaltaTor_FragmentDirectory1(index), Workspace.WS_CaltaTor_FragmentDirectory2(index), Workspace.WS_CaltaTor_FragmentDirectory3(index)}
@@ -187,10 +191,13 @@ Public Class FileTests
         Assert.Equal(working, File.ReadAllText(opened).Trim())
         File.WriteAllText(working, "first text, changed")
         UI.Run(Sub()
-                   Program.MainForm.TabControl_Files.SelectedTab = Program.MainForm.TabControl_Files.TabPages("TabPageAllFiles")
-                   SelectFiles("report one.txt")
-                   Key("LstFiles_KeyUp", Keys.Control Or Keys.I)
+                   ' Checked in from the "Files checked out" tab.
+                   Dim tabs = Program.MainForm.TabControl_Files
+                   tabs.SelectedTab = Program.MainForm.TabPageFilesCheckedOut
+                   Program.MainForm.ListView_CheckOutDocuments.Items(0).Selected = True
+                   Key("ListView_CheckOutDocuments_KeyUp", Keys.Control Or Keys.I)
                    out = CheckedOut()
+                   tabs.SelectedTab = Program.MainForm.TabPageAllFiles
                    version = Details("report one.txt")
                End Sub)
         Assert.Empty(out)
@@ -206,7 +213,7 @@ Public Class FileTests
 
     <Fact>
     Public Sub CancelCheckOutDropsCopyAndLock()
-        Dim root = MountedWithFiles("memo a.txt", "memo a", "memo b.txt", "memo b")
+        MountedWithFiles("memo a.txt", "memo a", "memo b.txt", "memo b")
         Opener()
         Dim working = Path.Combine(GlobalVariables.CaltaTorLocalTempWorkingDirectory, "memo b.txt")
         Dim out As List(Of String) = Nothing
@@ -215,7 +222,7 @@ Public Class FileTests
                    SelectFiles("memo a.txt")
                    Key("LstFiles_KeyUp", Keys.Control Or Keys.O)
                    SelectFiles("memo b.txt")
-                   Key("LstFiles_KeyUp", Keys.Control Or Keys.O)
+                   Handler("LstFiles_DoubleClick")
                    out = CheckedOut()
                End Sub)
         Assert.Equal({"memo a.txt", "memo b.txt"}, out.OrderBy(Function(s) s).ToArray())
@@ -224,7 +231,7 @@ Public Class FileTests
         Assert.NotEmpty(Directory.GetFiles(locks))
         UI.Run(Sub()
                    SelectFiles("memo b.txt")
-                   Key("LstFiles_KeyUp", Keys.Control Or Keys.Q)
+                   Program.MainForm.ContextMenu_CheckOut.PerformClick()
                    out = CheckedOut()
                End Sub)
         Assert.Equal({"memo a.txt"}, out)
@@ -392,6 +399,9 @@ Public Class FileTests
         Assert.Equal({"a one.txt"}, inProject)
         Assert.Equal({"b two.txt"}, inSub)
         Assert.Equal({"c three.txt", "d four.txt"}, inArchive.OrderBy(Function(n) n).ToArray())
+        ' The plain copies are staged in the temporary working folder only, never beside the file system's root.
+        Assert.False(Directory.Exists(Path.Combine(Path.GetPathRoot(project), "Project Files")))
+        Assert.False(Directory.Exists(Path.Combine(Path.GetPathRoot(project), "Archive Box")))
     End Sub
 
     ''' <summary>A workspace holding folders "Project Files" (two files) and "Archive Box" (one file).</summary>
@@ -537,9 +547,11 @@ Public Class FileTests
         Dim root = Mounted()
         Dim files = Sources(root, "desk note.txt", "on the desk", "stay here.txt", "stays")
         Dim folder = SourceFolder(root, "Desk Folder", "inner one.txt", "inner two.txt")
-        Dim desktop = Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory)
-        If Directory.Exists(desktop) Then Directory.Delete(desktop, True)
+        ' The user's desktop folder, as Mono finds it, is a new folder of this test.
+        Dim desktop = Path.Combine(root, "Desktop")
         Directory.CreateDirectory(desktop)
+        Environment.SetEnvironmentVariable("XDG_DESKTOP_DIR", desktop)
+        Assert.Equal(desktop, Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory))
         Dim shown As List(Of String) = Nothing
         UI.Run(Sub()
                    SelectRoot()
@@ -610,5 +622,72 @@ Public Class FileTests
                End Sub)
         Assert.Equal(0, UI.Pending())
         Assert.Equal("new text", StoredText("same name.txt"))
+    End Sub
+
+    <Fact>
+    Public Sub PasteIntoARenamedFolderKeepsTheText()
+        MountedWithFolders()
+        Opener()
+        ' A renamed folder has no folder of its name in the temporary working folder yet.
+        AnswerInput("CaltaTor - Folder rename", "Archive Renamed")
+        Dim inArchive As List(Of String) = Nothing
+        UI.Run(Sub()
+                   SelectFolder("Archive Box")
+                   Program.MainForm.RenameDirectoryToolStripMenuItem1.PerformClick()
+                   SelectFolder("Project Files")
+                   SelectFiles("a one.txt")
+                   Key("LstFiles_KeyUp", Keys.Control Or Keys.C)
+                   SelectFolder("Archive Renamed")
+                   Key("LstFiles_KeyUp", Keys.Control Or Keys.V)
+                   SelectFolder("Archive Renamed")
+                   inArchive = Listed()
+                   SelectFiles("a one.txt")
+                   Key("LstFiles_KeyUp", Keys.Control Or Keys.O)
+               End Sub)
+        Assert.Equal({"a one.txt", "c three.txt"}, inArchive.OrderBy(Function(n) n).ToArray())
+        Assert.Equal("a one.txt", File.ReadAllText(Path.Combine(GlobalVariables.CaltaTorLocalTempWorkingDirectory, "Archive Renamed", "a one.txt")))
+        ' The parts are joined in the temporary working folder, never beside the file system's root.
+        Assert.False(Directory.Exists(Path.Combine(Path.GetPathRoot(GlobalVariables.CaltaTorLocalTempWorkingDirectory), "Archive Renamed")))
+    End Sub
+
+    <Fact>
+    Public Sub DeletingACheckedOutFileIsRefused()
+        MountedWithFiles("in use.txt", "busy", "idle file.txt", "idle")
+        Opener()
+        UI.AnswerBox("CaltaTor - Delete a file", "OK")
+        Dim shown As List(Of String) = Nothing
+        UI.Run(Sub()
+                   Details("in use.txt")
+                   Key("LstFiles_KeyUp", Keys.Control Or Keys.O)
+                   Details("in use.txt")
+                   Key("LstFiles_KeyUp", Keys.Delete)
+                   SelectRoot()
+                   shown = Listed()
+               End Sub)
+        Assert.Equal(0, UI.Pending())
+        Assert.Contains(UI.Seen, Function(s) s.Contains("The document is checked-out"))
+        Assert.Equal({"idle file.txt", "in use.txt"}, shown.OrderBy(Function(n) n).ToArray())
+        Dim store = Workspace.WS_CaltaTor_FragmentDirectory3(Workspace.Workspace_Current_Index)
+        Assert.Equal(2, Directory.GetFiles(store, "in use.txt.CaltaTorxM*").Length)
+    End Sub
+
+    <Fact>
+    Public Sub RenamingToATakenNameAsksAgain()
+        MountedWithFiles("first.txt", "one", "second.txt", "two")
+        AnswerInput("CaltaTor - File rename", "second.txt")
+        UI.Answer(Function(f) f.GetType().Name = "MessageBoxForm" AndAlso UI.MessageText(f).StartsWith("This Filename exists already"),
+                  Sub(f)
+                      AnswerInput("CaltaTor - File rename", "third.txt")
+                      UI.Click(f, "OK")
+                  End Sub)
+        Dim shown As List(Of String) = Nothing
+        UI.Run(Sub()
+                   Details("first.txt")
+                   Key("LstFiles_KeyUp", Keys.F2)
+                   SelectRoot()
+                   shown = Listed()
+               End Sub)
+        Assert.Equal(0, UI.Pending())
+        Assert.Equal({"second.txt", "third.txt"}, shown.OrderBy(Function(n) n).ToArray())
     End Sub
 End Class
