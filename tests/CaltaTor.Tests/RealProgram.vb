@@ -17,12 +17,20 @@ Public NotInheritable Class RealProgram
     Private ReadOnly Output As New Text.StringBuilder
     Public ReadOnly Program As Process
 
+    Private Shared ReadOnly Homes As New List(Of String)
+
     ''' <summary>A HOME of its own for one user of the program.</summary>
     Public Shared Function NewHome() As String
         Dim home As String = Path.Combine(Path.GetTempPath(), "caltator-home-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(home)
+        Homes.Add(home)
         Return home
     End Function
+
+    Public Shared Sub DeleteHomes()
+        Homes.ForEach(Sub(home) Directory.Delete(home, True))
+        Homes.Clear()
+    End Sub
 
     Public Sub New(ByVal home As String)
         Screen = Process.Start(New ProcessStartInfo("Xvfb", "-displayfd 1 -screen 0 1280x1024x24 -nolisten tcp") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})

@@ -3,6 +3,11 @@
 ''' the first one wrote, and a second CaltaTor refused.
 ''' </summary>
 Public Class RealProgramTests
+    Implements IDisposable
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        RealProgram.DeleteHomes()
+    End Sub
 
     <Fact>
     Public Sub ClosingTheWindowAsksAndYesEndsTheProgram()
