@@ -307,8 +307,10 @@ Partial Module Code_Base
         Dim Ws_Name_Act As String
 
         ' Clearing the name frees the slot. The selected combo item is taken to be the current
-        ' workspace.
+        ' workspace. Tag -1 keeps the combo handler from mounting when the removal clears the
+        ' selection (Mono raises SelectedIndexChanged there).
         WS_Name(Workspace_Current_Index) = Nothing
+        Form_CaltaTor.Workspace_ComboBox.Tag = -1
         Form_CaltaTor.Workspace_ComboBox.Items.Remove(Form_CaltaTor.Workspace_ComboBox.SelectedItem)
 
         ws_number_local = Workspace_Count()
