@@ -171,6 +171,10 @@ Public Class LocalWorkspaceTests
         End Try
         Assert.Equal(first, Workspace.Workspace_Current_Index)
         Assert.Equal(GlobalVariables.CaltaTor_RootTextWorkspace & "Private", TreeRoot())
+        ' The Free licence allows one workspace: with two mounted the Mount button is switched off.
+        Dim enabled As Boolean = True
+        UI.Run(Sub() enabled = Program.MainForm.Mount_Workspace_Button.Enabled)
+        Assert.False(enabled)
     End Sub
 
     <Fact>
