@@ -510,7 +510,7 @@ Partial Module Code_Base
 
                     Select Case Filename
                         Case Is <> String.Empty
-                            _ok = ConsistencyCheckFileLevel_Main(Filename, repair, Filetype, DeepLevel_TestMetaAndContentPart, True, maxPartitionFailureLevel_Ref, res_Repair_flag, IsMetaDataValid_After_Check, IsContentdataValid_After_Check, integrity_status_file_checksumexistence_ref, filelist_array, Xml_Workspaces, TryCache)
+                            _ok = ConsistencyCheckFileLevel_Main(Filename, repair, Filetype, DeepLevel_TestMetaAndContentPart, True, maxPartitionFailureLevel_Ref, res_Repair_flag, IsMetaDataValid_After_Check, IsContentdataValid_After_Check, integrity_status_file_checksumexistence_ref, filelist_array, Xml_Workspaces, TryCache) And _ok
                     End Select
 
                     ' Pumps messages so the Abort button can set GlobalInterrupt between files.

@@ -34,6 +34,7 @@ Public Class AnalyzeTests
         For Each f In files
             File.WriteAllText(f, "Content of " & Path.GetFileName(f) & " " & New String("x"c, 100))
         Next
+        If files.Length > 5 Then UI.AnswerBox("CaltaTor - Directory and File selection", "Yes")
         If files.Length > 0 Then UI.Run(Sub() Assert.True(DragDropHandle(files, False)))
         Return root
     End Function
@@ -143,5 +144,66 @@ Public Class AnalyzeTests
         File.Delete(Fragments(1, ".CaltaTorxCA").Single())
         File.Delete(Fragments(2, ".CaltaTorxCA").Single())
         Assert.Equal({"..\plan.txt Version 1|Failed"}, Check(Function(f) f.AnalyzeRepair_Button))
+    End Sub
+    <Fact>
+    Public Sub AbortStopsARunningCheck()
+        Dim names = Enumerable.Range(1, 12).Select(Function(i) "doc" & i & ".txt").ToArray()
+        MountedWorkspace(names)
+        Dim rows As New List(Of String)
+        Dim closeEnabled As Boolean
+        UI.Answer(Function(f) TypeOf f Is Form_Consistency_Check, Sub(f)
+                                                                      Dim c = CType(f, Form_Consistency_Check)
+                                                                      ' Close is disabled while the check runs; Abort stops it.
+                                                                      closeEnabled = c.Close_form_Button.Enabled
+                                                                      c.Abort_button.PerformClick()
+                                                                      WhenCheckEnds(rows, Sub(c2)
+                                                                                              closeEnabled = Not closeEnabled And c2.Close_form_Button.Enabled And Not c2.Abort_button.Enabled
+                                                                                              c2.Close_form_Button.PerformClick()
+                                                                                          End Sub)
+                                                                  End Sub)
+        UI.Run(Sub()
+                   AnalyzeTab()
+                   Program.MainForm.analyze_Button.PerformClick()
+               End Sub)
+        Assert.InRange(rows.Count, 1, names.Length - 1)
+        Assert.True(closeEnabled)
+    End Sub
+
+    <Fact>
+    Public Sub TheAllFilesCheckFailsWhenAnyFileFails()
+        Dim root = MountedWorkspace("a.txt")
+        Dim partOfA = Fragments(1, ".CaltaTorxCA").Single()
+        Dim other = Path.Combine(root, "sources", "b.txt")
+        File.WriteAllText(other, "Content of b")
+        UI.Run(Sub() Assert.True(DragDropHandle({other}, False)))
+        Dim partOfB = Fragments(1, ".CaltaTorxCA").Single(Function(f) f <> partOfA)
+        ' Whichever file the check takes last, one file missing part A in two places fails the whole check.
+        For Each part In {partOfA, partOfB}
+            Dim lost = {part, Path.Combine(Storage(2), Path.GetFileName(part))}
+            Dim saved = lost.Select(Function(f) File.ReadAllBytes(f)).ToArray()
+            Array.ForEach(lost, AddressOf File.Delete)
+            UI.Run(Sub()
+                       Dim repaired As Boolean
+                       Assert.False(Code_Base.ConsistencyCheck(True, False, repaired, ConsistencyCheckAction.MetaFileAndAllContentFiles, False))
+                   End Sub)
+            For i = 0 To lost.Length - 1
+                File.WriteAllBytes(lost(i), saved(i))
+            Next
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub AnalyzeAndRebuildOfTheSelectedFile()
+        MountedWorkspace("plan.txt")
+        Dim lost = Fragments(3, ".CaltaTorxCC").Single()
+        File.Delete(lost)
+        UI.AnswerBox("CaltaTor - File Analysis", "OK")
+        UI.Run(Sub()
+                   Dim f = Program.MainForm
+                   f.LstFiles.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = "plan.txt").Selected = True
+                   f.CheckConsistency_ToolStripMenuItem.PerformClick()
+               End Sub)
+        Assert.Contains(UI.Seen, Function(t) t.Contains("Consistency Check Results for: plan.txt") AndAlso t.Contains("All Snippets exist: True"))
+        Assert.True(File.Exists(lost))
     End Sub
 End Class
