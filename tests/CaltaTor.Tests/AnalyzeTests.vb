@@ -206,4 +206,27 @@ Public Class AnalyzeTests
         Assert.Contains(UI.Seen, Function(t) t.Contains("Consistency Check Results for: plan.txt") AndAlso t.Contains("All Snippets exist: True"))
         Assert.True(File.Exists(lost))
     End Sub
+    <Fact>
+    Public Sub InformationPanelsShowWhatRunsAndCloseWhenItEnds()
+        MountedWorkspace("plan.txt")
+        ' The progress panel was up while the file was added, and is gone now.
+        Assert.Contains(UI.Seen, Function(t) t.StartsWith("Form_InformationPanel:"))
+        UI.Run(Sub()
+                   Assert.DoesNotContain(Application.OpenForms.Cast(Of Form)(), Function(f) TypeOf f Is Form_InformationPanel AndAlso f.Visible)
+                   Assert.True(Program.MainForm.SuperTabControl1.Enabled)
+               End Sub)
+        ' The small panel lists the steps, and closes (the wait cursor goes) with the dialog.
+        Dim steps As New List(Of String)
+        WhenCheckEnds(New List(Of String), Sub(c)
+                                               steps.AddRange(Program.MainForm.InfoPanelMainScreenListView.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text & "|" & i.SubItems(1).Text))
+                                               c.Close_form_Button.PerformClick()
+                                           End Sub)
+        UI.Run(Sub()
+                   AnalyzeTab()
+                   Program.MainForm.analyze_Button.PerformClick()
+                   Assert.Equal(Cursors.Arrow, Program.MainForm.Cursor)
+               End Sub)
+        ' The dialog's last step, the drive statistics, is what the panel shows when the check has ended.
+        Assert.Equal({"Drive 1|OK", "Drive 2|OK", "Drive 3|OK"}, steps)
+    End Sub
 End Class
