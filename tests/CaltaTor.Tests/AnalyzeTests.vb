@@ -1,5 +1,11 @@
 ''' <summary>Analyze tab: drive statistics, consistency check and rebuild, information panels.</summary>
 Public Class AnalyzeTests
+    Implements IDisposable
+
+    ''' <summary>The document last shown stays in a shared field; a later test's empty selection must not meet it.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        GlobalVariables.FileInfo_FileOnDisplay = ""
+    End Sub
 
     ''' <summary>Creates and mounts a local workspace from the first-run dialog (as LocalWorkspaceTests does) and adds the files through the drop path.</summary>
     Private Shared Function MountedWorkspace(ParamArray names As String()) As String
