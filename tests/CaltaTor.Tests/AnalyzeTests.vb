@@ -2,9 +2,13 @@
 Public Class AnalyzeTests
     Implements IDisposable
 
-    ''' <summary>The document last shown stays in a shared field; a later test's empty selection must not meet it.</summary>
+    ''' <summary>
+    ''' What a new process starts without: the document last shown (a later test's empty selection
+    ''' must not meet it) and the cached file lists of this test's workspace.
+    ''' </summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         GlobalVariables.FileInfo_FileOnDisplay = ""
+        Code_Base.PathCacheEmpty()
     End Sub
 
     ''' <summary>Creates and mounts a local workspace from the first-run dialog (as LocalWorkspaceTests does) and adds the files through the drop path.</summary>
