@@ -1,5 +1,15 @@
 ''' <summary>Analyze tab: drive statistics, consistency check and rebuild, information panels.</summary>
 Public Class AnalyzeTests
+    Implements IDisposable
+
+    ''' <summary>
+    ''' What a new process starts without: the document last shown (a later test's empty selection
+    ''' must not meet it) and the cached file lists of this test's workspace.
+    ''' </summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        GlobalVariables.FileInfo_FileOnDisplay = ""
+        Code_Base.PathCacheEmpty()
+    End Sub
 
     ''' <summary>Creates and mounts a local workspace from the first-run dialog (as LocalWorkspaceTests does) and adds the files through the drop path.</summary>
     Private Shared Function MountedWorkspace(ParamArray names As String()) As String
@@ -34,6 +44,7 @@ Public Class AnalyzeTests
         For Each f In files
             File.WriteAllText(f, "Content of " & Path.GetFileName(f) & " " & New String("x"c, 100))
         Next
+        If files.Length > 5 Then UI.AnswerBox("CaltaTor - Directory and File selection", "Yes")
         If files.Length > 0 Then UI.Run(Sub() Assert.True(DragDropHandle(files, False)))
         Return root
     End Function
@@ -143,5 +154,89 @@ Public Class AnalyzeTests
         File.Delete(Fragments(1, ".CaltaTorxCA").Single())
         File.Delete(Fragments(2, ".CaltaTorxCA").Single())
         Assert.Equal({"..\plan.txt Version 1|Failed"}, Check(Function(f) f.AnalyzeRepair_Button))
+    End Sub
+    <Fact>
+    Public Sub AbortStopsARunningCheck()
+        Dim names = Enumerable.Range(1, 12).Select(Function(i) "doc" & i & ".txt").ToArray()
+        MountedWorkspace(names)
+        Dim rows As New List(Of String)
+        Dim closeEnabled As Boolean
+        UI.Answer(Function(f) TypeOf f Is Form_Consistency_Check, Sub(f)
+                                                                      Dim c = CType(f, Form_Consistency_Check)
+                                                                      ' Close is disabled while the check runs; Abort stops it.
+                                                                      closeEnabled = c.Close_form_Button.Enabled
+                                                                      c.Abort_button.PerformClick()
+                                                                      WhenCheckEnds(rows, Sub(c2)
+                                                                                              closeEnabled = Not closeEnabled And c2.Close_form_Button.Enabled And Not c2.Abort_button.Enabled
+                                                                                              c2.Close_form_Button.PerformClick()
+                                                                                          End Sub)
+                                                                  End Sub)
+        UI.Run(Sub()
+                   AnalyzeTab()
+                   Program.MainForm.analyze_Button.PerformClick()
+               End Sub)
+        Assert.InRange(rows.Count, 1, names.Length - 1)
+        Assert.True(closeEnabled)
+    End Sub
+
+    <Fact>
+    Public Sub TheAllFilesCheckFailsWhenAnyFileFails()
+        Dim root = MountedWorkspace("a.txt")
+        Dim partOfA = Fragments(1, ".CaltaTorxCA").Single()
+        Dim other = Path.Combine(root, "sources", "b.txt")
+        File.WriteAllText(other, "Content of b")
+        UI.Run(Sub() Assert.True(DragDropHandle({other}, False)))
+        Dim partOfB = Fragments(1, ".CaltaTorxCA").Single(Function(f) f <> partOfA)
+        ' Whichever file the check takes last, one file missing part A in two places fails the whole check.
+        For Each part In {partOfA, partOfB}
+            Dim lost = {part, Path.Combine(Storage(2), Path.GetFileName(part))}
+            Dim saved = lost.Select(Function(f) File.ReadAllBytes(f)).ToArray()
+            Array.ForEach(lost, AddressOf File.Delete)
+            UI.Run(Sub()
+                       Dim repaired As Boolean
+                       Assert.False(Code_Base.ConsistencyCheck(True, False, repaired, ConsistencyCheckAction.MetaFileAndAllContentFiles, False))
+                   End Sub)
+            For i = 0 To lost.Length - 1
+                File.WriteAllBytes(lost(i), saved(i))
+            Next
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub AnalyzeAndRebuildOfTheSelectedFile()
+        MountedWorkspace("plan.txt")
+        Dim lost = Fragments(3, ".CaltaTorxCC").Single()
+        File.Delete(lost)
+        UI.AnswerBox("CaltaTor - File Analysis", "OK")
+        UI.Run(Sub()
+                   Dim f = Program.MainForm
+                   f.LstFiles.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = "plan.txt").Selected = True
+                   f.CheckConsistency_ToolStripMenuItem.PerformClick()
+               End Sub)
+        Assert.Contains(UI.Seen, Function(t) t.Contains("Consistency Check Results for: plan.txt") AndAlso t.Contains("All Snippets exist: True"))
+        Assert.True(File.Exists(lost))
+    End Sub
+    <Fact>
+    Public Sub InformationPanelsShowWhatRunsAndCloseWhenItEnds()
+        MountedWorkspace("plan.txt")
+        ' The progress panel was up while the file was added, and is gone now.
+        Assert.Contains(UI.Seen, Function(t) t.StartsWith("Form_InformationPanel:"))
+        UI.Run(Sub()
+                   Assert.DoesNotContain(Application.OpenForms.Cast(Of Form)(), Function(f) TypeOf f Is Form_InformationPanel AndAlso f.Visible)
+                   Assert.True(Program.MainForm.SuperTabControl1.Enabled)
+               End Sub)
+        ' The small panel lists the steps, and closes (the wait cursor goes) with the dialog.
+        Dim steps As New List(Of String)
+        WhenCheckEnds(New List(Of String), Sub(c)
+                                               steps.AddRange(Program.MainForm.InfoPanelMainScreenListView.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text & "|" & i.SubItems(1).Text))
+                                               c.Close_form_Button.PerformClick()
+                                           End Sub)
+        UI.Run(Sub()
+                   AnalyzeTab()
+                   Program.MainForm.analyze_Button.PerformClick()
+                   Assert.Equal(Cursors.Arrow, Program.MainForm.Cursor)
+               End Sub)
+        ' The dialog's last step, the drive statistics, is what the panel shows when the check has ended.
+        Assert.Equal({"Drive 1|OK", "Drive 2|OK", "Drive 3|OK"}, steps)
     End Sub
 End Class
