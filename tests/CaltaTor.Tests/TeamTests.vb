@@ -72,4 +72,32 @@ Public Class TeamTests
         Assert.True(UserIdentityRecord.LocalUser.UIR_Activated)
         Assert.True(File.Exists(Path.Combine(root, "Team.MxCaltaTor")))
     End Sub
+    ''' <summary>Another log-in (own settings) mounts the team workspace file through Mount workspace.</summary>
+    Friend Shared Sub SecondUserMounts(ByVal root As String, ByVal user As String)
+        LogIn(user)
+        FileDialogs.AnswerFileDialog("CaltaTor - Please Select a Workspace File", Path.Combine(root, "Team.CaltaTor"))
+        Try
+            UI.Run(Sub()
+                       Program.MainForm.Mount_Workspace_Button.PerformClick()
+                       UI.Pump(300)
+                   End Sub)
+            Assert.True(0 = UI.Pending(), "unanswered: " & String.Join(" | ", UI.Seen))
+        Finally
+            UI.ClearAnswers()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SecondUserWaitsForActivation()
+        Dim root = CreateTeam()
+        SecondUserMounts(root, "bert")
+        Assert.Equal("Team", Workspace.WS_Name(Workspace.Workspace_Current_Index))
+        Assert.Equal("bert", UserIdentityRecord.LocalUser.UIR_Username)
+        Assert.Equal(CaltaTor_UserRoles.User, UserIdentityRecord.LocalUser.UIR_Role)
+        Assert.False(UserIdentityRecord.LocalUser.UIR_Activated)
+        UI.Run(Sub()
+                   Assert.True(Program.MainForm.Panel_UserActivated.Visible, "waiting picture")
+                   Assert.False(Program.MainForm.TabControl_Files.Enabled, "files closed")
+               End Sub)
+    End Sub
 End Class
