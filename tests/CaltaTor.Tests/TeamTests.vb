@@ -9,9 +9,27 @@ Public Class TeamTests
                End Sub)
     End Sub
 
-    ''' <summary>A fresh log-in of that user on the licensed version.</summary>
+    Private Shared LoggedIn As String
+    Private Shared ReadOnly KeptSettings As New Dictionary(Of String, Dictionary(Of String, Object))
+
+    ''' <summary>
+    ''' A log-in of that user on the licensed version, with the settings that user had at the last log-out (none at the first).
+    ''' </summary>
     Friend Shared Sub LogIn(ByVal user As String)
+        Dim settings = CaltaTor.My.MySettings.Default
+        If LoggedIn IsNot Nothing Then
+            UI.Run(Sub() KeptSettings(LoggedIn) = settings.Properties.Cast(Of System.Configuration.SettingsProperty)().ToDictionary(Function(p) p.Name, Function(p) settings(p.Name)))
+        End If
         Program.FreshUser()
+        If KeptSettings.ContainsKey(user) Then
+            UI.Run(Sub()
+                       For Each kept In KeptSettings(user)
+                           settings(kept.Key) = kept.Value
+                       Next
+                       settings.Save()
+                   End Sub)
+        End If
+        LoggedIn = user
         UI.Answer(Function(f) TypeOf f Is Form_Password_CPW, Sub(f) Program.FillCPW(f, user, "Secret#1", "Secret#1"))
         Program.StartAndLogIn()
         Licensed()
@@ -23,6 +41,8 @@ Public Class TeamTests
         For Each d In {"S1", "S2", "S3"}
             Directory.CreateDirectory(Path.Combine(root, d))
         Next
+        LoggedIn = Nothing
+        KeptSettings.Clear()
         LogIn("anna")
         UI.Answer(Function(f) TypeOf f Is Form_Password_DPW, Sub(f)
                                                                  Dim d = CType(f, Form_Password_DPW)
@@ -72,25 +92,25 @@ Public Class TeamTests
         Assert.True(UserIdentityRecord.LocalUser.UIR_Activated)
         Assert.True(File.Exists(Path.Combine(root, "Team.MxCaltaTor")))
     End Sub
-    ''' <summary>Another log-in (own settings) mounts the team workspace file through Mount workspace.</summary>
-    Friend Shared Sub SecondUserMounts(ByVal root As String, ByVal user As String)
+    ''' <summary>The user logs in and mounts the team workspace file through Mount workspace.</summary>
+    Friend Shared Sub Mounts(ByVal root As String, ByVal user As String)
         LogIn(user)
         FileDialogs.AnswerFileDialog("CaltaTor - Please Select a Workspace File", Path.Combine(root, "Team.CaltaTor"))
+        UI.AnswerBox("CaltaTor - User", "OK")
         Try
             UI.Run(Sub()
                        Program.MainForm.Mount_Workspace_Button.PerformClick()
                        UI.Pump(300)
                    End Sub)
-            Assert.True(0 = UI.Pending(), "unanswered: " & String.Join(" | ", UI.Seen))
+            Assert.True(1 = UI.Pending(), user & ": " & String.Join(" | ", UI.Seen) & String.Join(vbLf, Program.MainForm.ListView_SystemAuditTrail.Items.Cast(Of ListViewItem)().Select(Function(i) i.SubItems(2).Text)))
         Finally
             UI.ClearAnswers()
         End Try
     End Sub
-
     <Fact>
     Public Sub SecondUserWaitsForActivation()
         Dim root = CreateTeam()
-        SecondUserMounts(root, "bert")
+        Mounts(root, "bert")
         Assert.Equal("Team", Workspace.WS_Name(Workspace.Workspace_Current_Index))
         Assert.Equal("bert", UserIdentityRecord.LocalUser.UIR_Username)
         Assert.Equal(CaltaTor_UserRoles.User, UserIdentityRecord.LocalUser.UIR_Role)
@@ -99,5 +119,98 @@ Public Class TeamTests
                    Assert.True(Program.MainForm.Panel_UserActivated.Visible, "waiting picture")
                    Assert.False(Program.MainForm.TabControl_Files.Enabled, "files closed")
                End Sub)
+    End Sub
+
+    ''' <summary>The User tab's rows as "name|role|state", after its Refresh button.</summary>
+    Friend Shared Function RefreshedUsers() As List(Of String)
+        Dim rows As List(Of String) = Nothing
+        UI.Run(Sub()
+                   Program.MainForm.UserRefreshButton.PerformClick()
+                   rows = Program.MainForm.UserListView.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text & "|" & i.SubItems(1).Text & "|" & i.SubItems(2).Text).ToList()
+               End Sub)
+        Return rows
+    End Function
+
+    ''' <summary>Selects the user's row and clicks the button (Edit privileges, Delete user) on the forms' thread.</summary>
+    Friend Shared Sub OnUserRow(ByVal user As String, ByVal button As Button)
+        UI.Run(Sub()
+                   Dim row = Program.MainForm.UserListView.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = user)
+                   row.Selected = True
+                   Program.MainForm.UserListView.FocusedItem = row
+                   button.PerformClick()
+                   UI.Pump(200)
+               End Sub)
+        Assert.True(0 = UI.Pending(), "unanswered: " & String.Join(" | ", UI.Seen))
+        UI.ClearAnswers()
+    End Sub
+
+    ''' <summary>The admin activates the user as User with those rights (Form_UserRights, Save).</summary>
+    Friend Shared Sub Activate(ByVal user As String, ByVal ParamArray rights() As String)
+        UI.Answer(Function(f) TypeOf f Is Form_UserRights, Sub(f)
+                                                               Dim r = CType(f, Form_UserRights)
+                                                               r.CheckBox_Activate.Checked = True
+                                                               r.RadioButton_User.Checked = True
+                                                               For Each box In UI.AllControls(r).OfType(Of CheckBox)().Where(Function(c) c IsNot r.CheckBox_Activate)
+                                                                   box.Checked = rights.Contains(box.Name)
+                                                               Next
+                                                               r.Button_Save.PerformClick()
+                                                           End Sub)
+        OnUserRow(user, Program.MainForm.UserPrivilegesButton)
+    End Sub
+
+    <Fact>
+    Public Sub AdminActivatesUserWhoThenOpensFiles()
+        Dim root = CreateTeam()
+        Dim workspacePassword = Workspace.WS_DPW(Workspace.Workspace_Current_Index)
+        Mounts(root, "bert")
+        Mounts(root, "anna")
+        Assert.Equal({"anna|Admin|Active", "bert|User|Waiting"}, RefreshedUsers().OrderBy(Function(r) r))
+        ' Cancel changes nothing.
+        UI.Answer(Function(f) TypeOf f Is Form_UserRights, Sub(f)
+                                                               CType(f, Form_UserRights).CheckBox_Activate.Checked = True
+                                                               CType(f, Form_UserRights).Button_Cancel.PerformClick()
+                                                           End Sub)
+        OnUserRow("bert", Program.MainForm.UserPrivilegesButton)
+        Assert.Contains("bert|User|Waiting", RefreshedUsers())
+        Activate("bert", "CheckBox_checkout", "CheckBox_checkin")
+        Assert.Contains("bert|User|Active", RefreshedUsers())
+
+        Mounts(root, "bert")
+        Assert.True(UserIdentityRecord.LocalUser.UIR_Activated)
+        Assert.Equal("110100", UserIdentityRecord.LocalUser.UIR_UserRights)
+        ' The key exchange gave bert the workspace's file key.
+        Assert.Equal(workspacePassword, Code_UserHandling.GetPassword(CaltaTor_FileType.File_ContentData, String.Empty))
+        UI.Run(Sub()
+                   Assert.False(Program.MainForm.Panel_UserActivated.Visible, "no waiting picture")
+                   Assert.True(Program.MainForm.TabControl_Files.Enabled, "files open")
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AuditExportMergesTheStoragePlacesLogs()
+        Dim root = CreateTeam()
+        Mounts(root, "anna")
+        Dim index = Workspace.Workspace_Current_Index
+        Dim logs = {Workspace.WS_CaltaTor_FragmentDirectory1(index), Workspace.WS_CaltaTor_FragmentDirectory2(index), Workspace.WS_CaltaTor_FragmentDirectory3(index)}.Select(Function(d) Path.Combine(d, ".CaltaTor.Logfiles")).ToList()
+        UI.Run(Sub() LogFileAddEntry_main("Team audit probe", 1, "plan.pdf", index))
+        ' The copies to the storage places are written by threads.
+        Dim until = Now.AddSeconds(10)
+        Do Until logs.All(Function(d) Directory.Exists(d) AndAlso Directory.GetFiles(d).Any(Function(f) File.ReadAllText(f).Contains("Team audit probe"))) OrElse Now > until
+            Threading.Thread.Sleep(100)
+        Loop
+        Assert.Equal({"anna|Admin|Active"}, RefreshedUsers())
+        Dim exported As String = Nothing
+        UI.Answer(Function(f) UI.MessageText(f) = "Report pasted to Clipboard", Sub(f) UI.Click(f, "OK"))
+        UI.Run(Sub()
+                   Program.MainForm.SuperTabControl3.SelectedTabIndex = 4
+                   Program.MainForm.Audit_Export_Button.PerformClick()
+                   exported = Clipboard.GetText()
+               End Sub)
+        Assert.True(0 = UI.Pending(), "unanswered: " & String.Join(" | ", UI.Seen))
+        UI.ClearAnswers()
+        Dim lines = exported.Split({vbNewLine}, StringSplitOptions.RemoveEmptyEntries)
+        Assert.Equal("Date Time;User Name;Origin;Client Account Name;Workspace;Client ID;Action;Document", lines(0))
+        Assert.Single(lines.Where(Function(l) l.Contains(";Team audit probe;plan.pdf")))
+        Assert.Contains(lines, Function(l) l.Contains(";Mounting workspace;"))
     End Sub
 End Class
