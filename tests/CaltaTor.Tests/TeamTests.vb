@@ -125,19 +125,20 @@ Public Class TeamTests
     Friend Shared Function RefreshedUsers() As List(Of String)
         Dim rows As List(Of String) = Nothing
         UI.Run(Sub()
+                   Program.MainForm.SuperTabControl3.SelectedTabIndex = 3
                    Program.MainForm.UserRefreshButton.PerformClick()
                    rows = Program.MainForm.UserListView.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text & "|" & i.SubItems(1).Text & "|" & i.SubItems(2).Text).ToList()
                End Sub)
         Return rows
     End Function
 
-    ''' <summary>Selects the user's row and clicks the button (Edit privileges, Delete user) on the forms' thread.</summary>
-    Friend Shared Sub OnUserRow(ByVal user As String, ByVal button As Button)
+    ''' <summary>Selects the user's row and runs the main form's handler of that button (Edit privileges, Delete user).</summary>
+    Friend Shared Sub OnUserRow(ByVal user As String, ByVal handler As String)
         UI.Run(Sub()
                    Dim row = Program.MainForm.UserListView.Items.Cast(Of ListViewItem)().First(Function(i) i.Text = user)
                    row.Selected = True
                    Program.MainForm.UserListView.FocusedItem = row
-                   button.PerformClick()
+                   GetType(Form_CaltaTor).GetMethod(handler, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Program.MainForm, {Program.MainForm, EventArgs.Empty})
                    UI.Pump(200)
                End Sub)
         Assert.True(0 = UI.Pending(), "unanswered: " & String.Join(" | ", UI.Seen))
@@ -155,7 +156,7 @@ Public Class TeamTests
                                                                Next
                                                                r.Button_Save.PerformClick()
                                                            End Sub)
-        OnUserRow(user, Program.MainForm.UserPrivilegesButton)
+        OnUserRow(user, "UserPrivilegesButton_Click")
     End Sub
 
     <Fact>
@@ -170,7 +171,7 @@ Public Class TeamTests
                                                                CType(f, Form_UserRights).CheckBox_Activate.Checked = True
                                                                CType(f, Form_UserRights).Button_Cancel.PerformClick()
                                                            End Sub)
-        OnUserRow("bert", Program.MainForm.UserPrivilegesButton)
+        OnUserRow("bert", "UserPrivilegesButton_Click")
         Assert.Contains("bert|User|Waiting", RefreshedUsers())
         Activate("bert", "CheckBox_checkout", "CheckBox_checkin")
         Assert.Contains("bert|User|Active", RefreshedUsers())
@@ -212,5 +213,32 @@ Public Class TeamTests
         Assert.Equal("Date Time;User Name;Origin;Client Account Name;Workspace;Client ID;Action;Document", lines(0))
         Assert.Single(lines.Where(Function(l) l.Contains(";Team audit probe;plan.pdf")))
         Assert.Contains(lines, Function(l) l.Contains(";Mounting workspace;"))
+    End Sub
+
+    <Fact>
+    Public Sub RightsAreEnforcedForUsersNotForTheAdmin()
+        Dim root = CreateTeam()
+        Mounts(root, "anna")
+        Assert.Equal({"anna|Admin|Active"}, RefreshedUsers())
+        For Each code In {"120", "140", "310", "490"}
+            Assert.True(UserPermissions_helper_confirmpermission(UserIdentityRecord.LocalUser, code, True, False), "admin refused " & code)
+        Next
+        ' Anna gives up the admin role: a user with check-out and check-in only.
+        Activate("anna", "CheckBox_checkout", "CheckBox_checkin")
+        Assert.Equal(CaltaTor_UserRoles.User, UserIdentityRecord.LocalUser.UIR_Role)
+        Dim dropped = Path.Combine(root, "plan.txt")
+        File.WriteAllText(dropped, "plan")
+        UI.AnswerBox("CaltaTor - User Permissions", "OK")
+        UI.AnswerBox("CaltaTor - User Permissions", "OK")
+        UI.Run(Sub()
+                   Assert.False(DragDropHandle({dropped}, False), "files added")
+                   Assert.False(Program.MainForm.DeleteToolStripMenuItem.Enabled, "delete offered")
+                   Assert.False(Program.MainForm.Audit_Export_Button.Enabled, "export offered")
+                   LogfileExport()
+               End Sub)
+        ' Both refusals (add, export) answered with the code's message.
+        Assert.Contains(UI.Seen, Function(s) s.Contains("You don't have permission to perform this action."))
+        Assert.Equal(0, UI.Pending())
+        UI.ClearAnswers()
     End Sub
 End Class
