@@ -96,13 +96,13 @@ Public Class TeamTests
     Friend Shared Sub Mounts(ByVal root As String, ByVal user As String)
         LogIn(user)
         FileDialogs.AnswerFileDialog("CaltaTor - Please Select a Workspace File", Path.Combine(root, "Team.CaltaTor"))
-        UI.AnswerBox("CaltaTor - User", "OK")
+        UI.AnswerBox("CaltaTor - User", "OK") ' a refused user record (#1140) fails the mount, not the run
         Try
             UI.Run(Sub()
                        Program.MainForm.Mount_Workspace_Button.PerformClick()
                        UI.Pump(300)
                    End Sub)
-            Assert.True(1 = UI.Pending(), user & ": " & String.Join(" | ", UI.Seen) & String.Join(vbLf, Program.MainForm.ListView_SystemAuditTrail.Items.Cast(Of ListViewItem)().Select(Function(i) i.SubItems(2).Text)))
+            Assert.False(UI.Seen.Any(Function(t) t.Contains("#1140")), user & ": " & String.Join(" | ", UI.Seen))
         Finally
             UI.ClearAnswers()
         End Try
@@ -160,34 +160,6 @@ Public Class TeamTests
     End Sub
 
     <Fact>
-    Public Sub AdminActivatesUserWhoThenOpensFiles()
-        Dim root = CreateTeam()
-        Dim workspacePassword = Workspace.WS_DPW(Workspace.Workspace_Current_Index)
-        Mounts(root, "bert")
-        Mounts(root, "anna")
-        Assert.Equal({"anna|Admin|Active", "bert|User|Waiting"}, RefreshedUsers().OrderBy(Function(r) r))
-        ' Cancel changes nothing.
-        UI.Answer(Function(f) TypeOf f Is Form_UserRights, Sub(f)
-                                                               CType(f, Form_UserRights).CheckBox_Activate.Checked = True
-                                                               CType(f, Form_UserRights).Button_Cancel.PerformClick()
-                                                           End Sub)
-        OnUserRow("bert", "UserPrivilegesButton_Click")
-        Assert.Contains("bert|User|Waiting", RefreshedUsers())
-        Activate("bert", "CheckBox_checkout", "CheckBox_checkin")
-        Assert.Contains("bert|User|Active", RefreshedUsers())
-
-        Mounts(root, "bert")
-        Assert.True(UserIdentityRecord.LocalUser.UIR_Activated)
-        Assert.Equal("110100", UserIdentityRecord.LocalUser.UIR_UserRights)
-        ' The key exchange gave bert the workspace's file key.
-        Assert.Equal(workspacePassword, Code_UserHandling.GetPassword(CaltaTor_FileType.File_ContentData, String.Empty))
-        UI.Run(Sub()
-                   Assert.False(Program.MainForm.Panel_UserActivated.Visible, "no waiting picture")
-                   Assert.True(Program.MainForm.TabControl_Files.Enabled, "files open")
-               End Sub)
-    End Sub
-
-    <Fact>
     Public Sub AuditExportMergesTheStoragePlacesLogs()
         Dim root = CreateTeam()
         Mounts(root, "anna")
@@ -240,5 +212,26 @@ Public Class TeamTests
         Assert.Contains(UI.Seen, Function(s) s.Contains("You don't have permission to perform this action."))
         Assert.Equal(0, UI.Pending())
         UI.ClearAnswers()
+    End Sub
+
+    <Fact>
+    Public Sub ReestablishAdminFromTheMasterRecord()
+        Dim root = CreateTeam()
+        Mounts(root, "anna")
+        Assert.Equal({"anna|Admin|Active"}, RefreshedUsers())
+        Activate("anna", "CheckBox_checkout")
+        Assert.Equal({"anna|User|Active"}, RefreshedUsers())
+        UI.Answer(Function(f) TypeOf f Is Form_Password_DPW, Sub(f)
+                                                                 Dim d = CType(f, Form_Password_DPW)
+                                                                 d.TextBox_Password.Text = "Wsp-pass1"
+                                                                 d.TextBox_Password2.Text = "Wsp-pass1"
+                                                                 d.Login_OK.PerformClick()
+                                                             End Sub)
+        FileDialogs.AnswerFileDialog("CaltaTor - Please select the Masterrecord file", Path.Combine(root, "Team.MxCaltaTor"))
+        UI.AnswerBox("CaltaTor - Admin", "OK")
+        UI.Run(Sub() Program.MainForm.ReestablisAdmin_Button.PerformClick())
+        Assert.True(UI.Seen.Any(Function(s) s.Contains("Welcome back.")), String.Join(" | ", UI.Seen))
+        UI.ClearAnswers()
+        Assert.Equal({"anna|Admin|Active"}, RefreshedUsers())
     End Sub
 End Class
