@@ -690,8 +690,9 @@ Partial Module Code_Base
             End If
         Next
 
-        ' This stays 0 only when the cache has no slots, in which case nothing is stored.
-        If secondsAgoMinimum > 0 Then
+        ' This stays 0 only when the cache has no slots, in which case nothing is stored. Only a
+        ' positive result is kept, so a file checked while missing is looked at again once written.
+        If secondsAgoMinimum > 0 And lastresult Then
 
             CacheConsistencyCheck.lastCheck_UTC(secondsAgoMinimum) = OffloadToServer.TimeToUnix(Datetime.Now)
             CacheConsistencyCheck.lastResult(secondsAgoMinimum) = CStr(lastresult)

@@ -109,7 +109,7 @@ Public Class TeamTests
             UI.ClearAnswers()
         End Try
     End Sub
-    <Fact(Skip:="Fault: the failed first read of the new user's record (its consistency check, src/Code_UserHandling.vb:626) leaves the file-list cache stale, so the record written next does not decrypt (#1140)")>
+    <Fact>
     Public Sub SecondUserWaitsForActivation()
         Dim root = CreateTeam()
         Mounts(root, "bert")
