@@ -162,6 +162,34 @@ Public Class TeamTests
     End Sub
 
     <Fact>
+    Public Sub AdminActivatesUserWhoThenOpensFiles()
+        Dim root = CreateTeam()
+        Dim workspacePassword = Workspace.WS_DPW(Workspace.Workspace_Current_Index)
+        Mounts(root, "bert")
+        Mounts(root, "anna")
+        Assert.Equal({"anna|Admin|Active", "bert|User|Waiting"}, RefreshedUsers().OrderBy(Function(r) r))
+        ' Cancel changes nothing.
+        UI.Answer(Function(f) TypeOf f Is Form_UserRights, Sub(f)
+                                                               CType(f, Form_UserRights).CheckBox_Activate.Checked = True
+                                                               CType(f, Form_UserRights).Button_Cancel.PerformClick()
+                                                           End Sub)
+        OnUserRow("bert", "UserPrivilegesButton_Click")
+        Assert.Contains("bert|User|Waiting", RefreshedUsers())
+        Activate("bert", "CheckBox_checkout", "CheckBox_checkin")
+        Assert.Contains("bert|User|Active", RefreshedUsers())
+
+        Mounts(root, "bert")
+        Assert.True(UserIdentityRecord.LocalUser.UIR_Activated)
+        Assert.Equal("110100", UserIdentityRecord.LocalUser.UIR_UserRights)
+        ' The key exchange gave bert the workspace's file key.
+        Assert.Equal(workspacePassword, Code_UserHandling.GetPassword(CaltaTor_FileType.File_ContentData, String.Empty))
+        UI.Run(Sub()
+                   Assert.False(Program.MainForm.Panel_UserActivated.Visible, "no waiting picture")
+                   Assert.True(Program.MainForm.TabControl_Files.Enabled, "files open")
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub AuditExportMergesTheStoragePlacesLogs()
         Dim root = CreateTeam()
         Mounts(root, "anna")
