@@ -245,6 +245,18 @@ Public Class TeamTests
     End Sub
 
     <Fact>
+    Public Sub AdminDeletesAUserButNotHimself()
+        Dim root = CreateTeam()
+        Mounts(root, "bert")
+        Mounts(root, "anna")
+        Assert.Equal({"anna|Admin|Active", "bert|User|Waiting"}, RefreshedUsers().OrderBy(Function(r) r))
+        UI.AnswerBox("CaltaTor - delete user", "OK")
+        OnUserRow("anna", "DeleteUser_Button_Click") ' answered: "You can not delete yourself."
+        OnUserRow("bert", "DeleteUser_Button_Click")
+        Assert.Equal({"anna|Admin|Active"}, RefreshedUsers())
+    End Sub
+
+    <Fact>
     Public Sub ReestablishAdminFromTheMasterRecord()
         Dim root = CreateTeam()
         Mounts(root, "anna")
