@@ -207,7 +207,7 @@ Module FAC
         Else
             If FsControllerFileSystemCommandType = FileSystemCommandType.SFTP Then
                 FilesArray = SFTP_File.FileAccessController_SFTP_DirectoryGetFiles(DriveNumber, PathFile, SearchPattern, SearchOption, WorkspaceIndex)
-                If FilesArray.Length = 0 Then FilesArray = Nothing
+                If FilesArray?.Length = 0 Then FilesArray = Nothing
             Else
                 If FsControllerFileSystemCommandType = FileSystemCommandType.CaltaTorSQL Then
                     FilesArray = SQL_File.FileAccessController_SQL_DirectoryGetFiles(DriveNumber, PathFile, SearchPattern, SearchOption, WorkspaceIndex)

@@ -40,6 +40,7 @@ Partial Public Class Demo
     Public Sub New()
 
         InitializeComponent()
+        CaltaTor_SFTP_InitializeSFTPComponent()
 
     End Sub
 
@@ -1324,7 +1325,7 @@ Partial Public Class Demo
             allDirs.Add(singleDir)
             pathStr = System.IO.Path.GetDirectoryName(pathStr)
 
-        Loop While pathStr <> String.Empty
+        Loop While pathStr <> String.Empty And pathStr <> "\"
 
         sftpCaltaTor_ctrl.CurrentDirectory = GlobalVariables.SFTP_Root
 

@@ -1,0 +1,68 @@
+''' <summary>Creates SFTP workspaces on the three local accounts caltator1..3 (127.0.0.1:2222).</summary>
+Public Module Sftp
+    Public Const Port As String = "2222"
+
+    ''' <summary>Where a remote path ("\X" = login home/X) of server n lies on this machine.</summary>
+    Public Function OnServer(ByVal n As Integer, ByVal remote As String) As String
+        Return "/home/caltator" & n & "/" & remote.Replace("\", "/").TrimStart("/"c)
+    End Function
+
+    ''' <summary>Fills the set-up dialog's SFTP tab with the three accounts (server 3 may be given).</summary>
+    Public Sub FillSftpTab(ByVal f As Form_Setup_Workspace, ByVal useLocalCache As Boolean, Optional ByVal user3 As String = "caltator3")
+        ' The test's own licence: a licensed version shows the SFTP tab.
+        LicenseIdentification.WhoAmI = CaltaTor_Version.Professional
+        LicenseHandling.GUISettingForLicenseAndWorkspaceType(False, -1)
+        f.TabControl_storagetype.SelectedIndex = 1
+        Dim users = {"caltator1", "caltator2", user3}
+        Dim boxes = {New TextBoxBase() {f.SFTPIP_TextBox1, f.SFTPPort_TextBox1, f.SFTPUser_TextBox1, f.SFTPPassword_TextBox1},
+                     New TextBoxBase() {f.SFTPIP_TextBox2, f.SFTPPort_TextBox2, f.SFTPUser_TextBox2, f.SFTPPassword_TextBox2},
+                     New TextBoxBase() {f.SFTPIP_TextBox3, f.SFTPPort_TextBox3, f.SFTPUser_TextBox3, f.SFTPPassword_TextBox3}}
+        For i = 0 To 2
+            boxes(i)(0).Text = "127.0.0.1"
+            boxes(i)(1).Text = Port
+            boxes(i)(2).Text = users(i)
+            boxes(i)(3).Text = "pw_" & users(i)
+        Next
+        f.SFTP_UseLocalCache_CheckBox.Checked = useLocalCache
+    End Sub
+
+    ''' <summary>Answers the workspace name and password, then takes the expert set-up.</summary>
+    Public Sub AnswerNameAndPassword(ByVal name As String)
+        UI.Answer(Function(f) TypeOf f Is Form_Password_DPW, Sub(f)
+                                                                 Dim d = CType(f, Form_Password_DPW)
+                                                                 d.TextBox_workspacename.Text = name
+                                                                 d.TextBox_Password.Text = "Wsp-pass1"
+                                                                 d.TextBox_Password2.Text = "Wsp-pass1"
+                                                                 d.GoToExpert_Button.PerformClick()
+                                                             End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' A new user starts the program, cancels the first set-up, then creates an SFTP workspace with
+    ''' the Setup button; returns the workspace file.
+    ''' </summary>
+    Public Function CreateWorkspace(ByVal name As String, ByVal useLocalCache As Boolean) As String
+        Program.FreshUser()
+        UI.Answer(Function(f) TypeOf f Is Form_Password_CPW, Sub(f) Program.FillCPW(f, "anna", "Secret-1", "Secret-1"))
+        Program.StartAndLogIn()
+        Dim folder = Path.Combine(Path.GetTempPath(), "ct-" & Guid.NewGuid().ToString("N").Substring(0, 6))
+        Directory.CreateDirectory(folder)
+        Dim file = Path.Combine(folder, name & ".CaltaTor")
+        AnswerNameAndPassword(name)
+        ' The set-up dialog is answered once its Load has taken the name (the name dialog opens inside it).
+        UI.Answer(Function(f) TypeOf f Is Form_Setup_Workspace AndAlso CType(f, Form_Setup_Workspace).WorkspaceName_Label.Text = name, Sub(f)
+                                                                    FillSftpTab(CType(f, Form_Setup_Workspace), useLocalCache)
+                                                                    CType(f, Form_Setup_Workspace).Button_Save.PerformClick()
+                                                                End Sub)
+        FileDialogs.AnswerFileDialog("CaltaTor - Save the Workspace File", file)
+        Try
+            UI.Run(Sub()
+                       Program.MainForm.Button_Setup.PerformClick()
+                       UI.Pump(300)
+                   End Sub)
+        Finally
+            UI.ClearAnswers()
+        End Try
+        Return file
+    End Function
+End Module
