@@ -45,6 +45,7 @@ Public Module Sftp
         Program.FreshUser()
         UI.Answer(Function(f) TypeOf f Is Form_Password_CPW, Sub(f) Program.FillCPW(f, "anna", "Secret-1", "Secret-1"))
         Program.StartAndLogIn()
+        UI.AnswerBox("CaltaTor - Admin not initiated", "OK")
         Dim folder = Path.Combine(Path.GetTempPath(), "ct-" & Guid.NewGuid().ToString("N").Substring(0, 6))
         Directory.CreateDirectory(folder)
         Dim file = Path.Combine(folder, name & ".CaltaTor")
@@ -53,6 +54,8 @@ Public Module Sftp
         UI.Answer(Function(f) TypeOf f Is Form_Setup_Workspace AndAlso CType(f, Form_Setup_Workspace).WorkspaceName_Label.Text = name, Sub(f)
                                                                     FillSftpTab(CType(f, Form_Setup_Workspace), useLocalCache)
                                                                     CType(f, Form_Setup_Workspace).Button_Save.PerformClick()
+                                                                    ' A refused set-up stays open: the test closes it.
+                                                                    If f.Visible Then CType(f, Form_Setup_Workspace).Button_Cancel.PerformClick()
                                                                 End Sub)
         FileDialogs.AnswerFileDialog("CaltaTor - Save the Workspace File", file)
         Try

@@ -3,7 +3,9 @@ Public Class SftpTests
 
     <Fact>
     Public Sub CreateSftpWorkspace()
+        UI.AnswerBox("CaltaTor - Admin not initiated", "OK")
         Dim file = Sftp.CreateWorkspace("Cloud", False)
+        Console.WriteLine(String.Join(vbLf, Program.AuditTrail()))
         Assert.True(IO.File.Exists(file))
         Dim index = Workspace.Workspace_Current_Index
         Assert.True(index > 0)
