@@ -48,7 +48,7 @@ Module Code_Password
         'just input at open document
         If (Workspace.Workspace_DPW_Action = PasswordAction.DPWJustInput) Or (Global_TemporaryWorkspaceVariables.ButtonPressed = WorkspaceSetupActions.TakeMeToExpertSetup) Then
             If (a And b And c And d) Then
-                Return True
+                Return Workspace.Workspace_DPW_Action = PasswordAction.DPWJustInput OrElse Password_HandleProcess_DPW(Password_Generate_fromTextAndKeyfiles(Global_TemporaryWorkspaceVariables.Password1, Global_TemporaryWorkspaceVariables.ListOfKeyFiles), True, Global_TemporaryWorkspaceVariables.ListOfKeyFiles, Global_TemporaryWorkspaceVariables.Password2)
             Else
                 Return False
             End If

@@ -1,6 +1,8 @@
 ''' <summary>Creates SFTP workspaces on the three local accounts caltator1..3 (127.0.0.1:2222).</summary>
 Public Module Sftp
     Public Const Port As String = "2222"
+    ''' <summary>The windows the last creation met.</summary>
+    Public Seen As New List(Of String)
 
     ''' <summary>Where a remote path ("\X" = login home/X) of server n lies on this machine.</summary>
     Public Function OnServer(ByVal n As Integer, ByVal remote As String) As String
@@ -64,6 +66,7 @@ Public Module Sftp
                        UI.Pump(300)
                    End Sub)
         Finally
+            Seen = UI.Seen.ToList()
             UI.ClearAnswers()
         End Try
         Return file

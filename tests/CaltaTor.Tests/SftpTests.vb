@@ -3,9 +3,8 @@ Public Class SftpTests
 
     <Fact>
     Public Sub CreateSftpWorkspace()
-        UI.AnswerBox("CaltaTor - Admin not initiated", "OK")
         Dim file = Sftp.CreateWorkspace("Cloud", False)
-        Console.WriteLine(String.Join(vbLf, Program.AuditTrail()))
+        Assert.DoesNotContain(Sftp.Seen, Function(s) s.Contains("Admin not initiated"))
         Assert.True(IO.File.Exists(file))
         Dim index = Workspace.Workspace_Current_Index
         Assert.True(index > 0)
@@ -14,7 +13,8 @@ Public Class SftpTests
         Dim root = Workspace.WS_SFTP_Root(index)
         Assert.StartsWith("\CaltaTor_ROOT_", root)
         For n = 1 To 3
-            Assert.True(Directory.Exists(Sftp.OnServer(n, root)))
+            ' The admin's user record lies on all three servers.
+            Assert.NotEmpty(Directory.GetFiles(Sftp.OnServer(n, root & "\" & UserLocalData.UserDirectory)))
         Next
     End Sub
 End Class
