@@ -4,6 +4,28 @@ Public Module Sftp
     ''' <summary>The windows the last creation met.</summary>
     Public Seen As New List(Of String)
 
+    ''' <summary>
+    ''' The program's SFTP connection to storage n, held by the Demo form's default instance (default
+    ''' instances are per thread: read on the forms' thread).
+    ''' </summary>
+    Public Function Client(ByVal n As Integer) As KellermanSoftware.NetSFtpLibrary.SFTP
+        Dim c As KellermanSoftware.NetSFtpLibrary.SFTP = Nothing
+        UI.Run(Sub() c = CaltaTor.My.MyProject.Forms.Demo._sftpCaltaTor(n))
+        Return c
+    End Function
+
+    ''' <summary>The Analyze tab's Reconnect button (its handler: the tab is not on screen).</summary>
+    Public Sub ClickReconnect()
+        UI.Run(Sub() GetType(Form_CaltaTor).GetMethod("Reconnect_Button_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Program.MainForm, {Program.MainForm.Reconnect_Button, EventArgs.Empty}))
+    End Sub
+
+    ''' <summary>The main form's audit trail, read on the forms' thread.</summary>
+    Public Function AuditTrail() As List(Of String)
+        Dim rows As List(Of String) = Nothing
+        UI.Run(Sub() rows = Program.AuditTrail())
+        Return rows
+    End Function
+
     ''' <summary>Where a remote path ("\X" = login home/X) of server n lies on this machine.</summary>
     Public Function OnServer(ByVal n As Integer, ByVal remote As String) As String
         Return "/home/caltator" & n & "/" & remote.Replace("\", "/").TrimStart("/"c)

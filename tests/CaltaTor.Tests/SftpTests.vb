@@ -17,4 +17,55 @@ Public Class SftpTests
             Assert.NotEmpty(Directory.GetFiles(Sftp.OnServer(n, root & "\" & UserLocalData.UserDirectory)))
         Next
     End Sub
+
+    <Fact>
+    Public Sub MountLogsInAndExitLogsOut()
+        Sftp.CreateWorkspace("Cloud", False)
+        ' Creating mounts the workspace: each storage is logged in to its own account.
+        For n = 1 To 3
+            Assert.True(Sftp.Client(n).IsConnected)
+            Assert.Equal("caltator" & n, Sftp.Client(n).UserName)
+        Next
+        UI.Run(Sub() Code_Base.Workspace_Exit_DoIt(Workspace.Workspace_Current_Index))
+        For n = 1 To 3
+            Assert.False(Sftp.Client(n).IsConnected)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ReconnectReportsADownServer()
+        Sftp.CreateWorkspace("Cloud", False)
+        Dim index = Workspace.Workspace_Current_Index
+        ' Server 2 goes down: nothing listens on its port any more.
+        Workspace.WS_sftp_Port2(index) = "1"
+        UI.AnswerBox("CaltaTor - SFTP Login", "OK")
+        Sftp.ClickReconnect()
+        Assert.Contains(UI.Seen, Function(s) s.Contains("Login failed at SFTP Server 2"))
+        Assert.Contains("Login failed at SFTP Server 2|failed|Cloud:SFTP Server2", Sftp.AuditTrail())
+        Assert.True(Sftp.Client(1).IsConnected)
+        Assert.False(Sftp.Client(2).IsConnected)
+        Assert.True(Sftp.Client(3).IsConnected)
+        ' Back up: Reconnect logs in to all three again.
+        Workspace.WS_sftp_Port2(index) = Sftp.Port
+        Sftp.ClickReconnect()
+        UI.ClearAnswers()
+        For n = 1 To 3
+            Assert.True(Sftp.Client(n).IsConnected)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub AuditLogsLandOnEachServer()
+        Sftp.CreateWorkspace("Cloud", False)
+        Dim root = Workspace.WS_SFTP_Root(Workspace.Workspace_Current_Index)
+        ' The log saver uploads in the background.
+        For n = 1 To 3
+            Dim logs = Sftp.OnServer(n, root & "\.CaltaTor.Logfiles")
+            Dim until = Now.AddSeconds(20)
+            Do Until (Directory.Exists(logs) AndAlso Directory.GetFiles(logs, "*.LxCaltaTor").Length > 0) OrElse Now > until
+                Threading.Thread.Sleep(200)
+            Loop
+            Assert.NotEmpty(Directory.GetFiles(logs, "*.LxCaltaTor"))
+        Next
+    End Sub
 End Class
