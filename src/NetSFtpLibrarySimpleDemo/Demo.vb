@@ -546,10 +546,10 @@ Partial Public Class Demo
         If login Then
 
 
-            _sftpCaltaTor(DriveNumber).HostAddress = Workspace.WS_sftp_Adress1(Workspace_index)
-            _sftpCaltaTor(DriveNumber).UserName = Workspace.WS_sftp_UserName1(Workspace_index)
-            _sftpCaltaTor(DriveNumber).Password = Workspace.WS_sftp_Password1(Workspace_index)
-            _sftpCaltaTor(DriveNumber).Port = Integer.Parse(Workspace.WS_sftp_Port1(Workspace_index))
+            _sftpCaltaTor(DriveNumber).HostAddress = {"", Workspace.WS_sftp_Adress1(Workspace_index), Workspace.WS_sftp_Adress2(Workspace_index), Workspace.WS_sftp_Adress3(Workspace_index)}(DriveNumber)
+            _sftpCaltaTor(DriveNumber).UserName = {"", Workspace.WS_sftp_UserName1(Workspace_index), Workspace.WS_sftp_UserName2(Workspace_index), Workspace.WS_sftp_UserName3(Workspace_index)}(DriveNumber)
+            _sftpCaltaTor(DriveNumber).Password = {"", Workspace.WS_sftp_Password1(Workspace_index), Workspace.WS_sftp_Password2(Workspace_index), Workspace.WS_sftp_Password3(Workspace_index)}(DriveNumber)
+            _sftpCaltaTor(DriveNumber).Port = Integer.Parse({"", Workspace.WS_sftp_Port1(Workspace_index), Workspace.WS_sftp_Port2(Workspace_index), Workspace.WS_sftp_Port3(Workspace_index)}(DriveNumber))
 
             _sftpCaltaTor(DriveNumber).OverwriteFiles = False
             _sftpCaltaTor(DriveNumber).OverwriteReadOnlyFiles = False
