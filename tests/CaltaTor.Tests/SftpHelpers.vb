@@ -93,4 +93,20 @@ Public Module Sftp
         End Try
         Return file
     End Function
+
+    ''' <summary>Drops the paths on the file list as a file manager would (its DragDrop handler).</summary>
+    Public Sub Drop(ParamArray paths() As String)
+        Dim data As New DataObject()
+        Dim list As New System.Collections.Specialized.StringCollection()
+        list.AddRange(paths)
+        data.SetFileDropList(list)
+        Dim args As New DragEventArgs(data, 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy)
+        GetType(Form_CaltaTor).GetMethod("LstFiles_DragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Program.MainForm, {Program.MainForm, args})
+    End Sub
+
+    ''' <summary>Selects the tree's root node, so the file list shows the top folder.</summary>
+    Public Sub SelectRoot()
+        Program.MainForm.Tv1.SelectedNode = Nothing
+        Program.MainForm.Tv1.SelectedNode = Program.MainForm.Tv1.Nodes(0)
+    End Sub
 End Module

@@ -68,4 +68,30 @@ Public Class SftpTests
             Assert.NotEmpty(Directory.GetFiles(logs, "*.LxCaltaTor"))
         Next
     End Sub
+
+    <Fact>
+    Public Sub FileJobsOnTheServers()
+        Sftp.CreateWorkspace("Cloud", False)
+        Dim root = Workspace.WS_SFTP_Root(Workspace.Workspace_Current_Index)
+        Dim source = Path.Combine(Path.GetTempPath(), "ct-src-" & Guid.NewGuid().ToString("N").Substring(0, 6))
+        Directory.CreateDirectory(source)
+        File.WriteAllText(Path.Combine(source, "plan.txt"), "the first plan")
+        Dim shown As List(Of String) = Nothing
+        UI.Run(Sub()
+                   Sftp.SelectRoot()
+                   Sftp.Drop(Path.Combine(source, "plan.txt"))
+                   UI.Pump(200)
+                   Sftp.SelectRoot()
+                   shown = Program.MainForm.LstFiles.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToList()
+               End Sub)
+        Assert.Equal({"plan.txt"}, shown)
+        ' Metadata parts: server 1 holds A and B, server 2 A and C, server 3 B and C.
+        Dim parts = {"AB", "AC", "BC"}
+        For n = 1 To 3
+            For Each part In parts(n - 1)
+                Assert.True(File.Exists(Sftp.OnServer(n, root & "\plan.txt.CaltaTorxM" & part)), n & part)
+            Next
+            Assert.Equal(2, Directory.GetFiles(Sftp.OnServer(n, root), "*.CaltaTorxC?").Length)
+        Next
+    End Sub
 End Class
