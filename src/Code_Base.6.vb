@@ -182,7 +182,7 @@ Partial Module Code_Base
 
             If addfile = True Then
                 extension = System.IO.Path.GetExtension(list(i))
-                filename = Replace(list(i), ReferenceDirectory & "\", String.Empty)
+                filename = Replace(list(i), ReferenceDirectory & IO.Path.DirectorySeparatorChar, String.Empty)
                 ' Keeps only the first 17 characters (the length of ".CaltaTor.Checkout") so a flag
                 ' file name can be matched by its prefix.
                 filename = Microsoft.VisualBasic.Left(filename, ".CaltaTor.Checkout".Length)
@@ -202,7 +202,7 @@ Partial Module Code_Base
 
             If addfile = True Then
 
-                list(i) = Replace(list(i), ReferenceDirectory & "\", String.Empty)
+                list(i) = Replace(list(i), ReferenceDirectory & IO.Path.DirectorySeparatorChar, String.Empty)
                 line = list(i)
 
 
@@ -342,7 +342,7 @@ Partial Module Code_Base
 
                 ' Each location's own root is stripped, so the three lists hold comparable
                 ' relative paths for the Union.
-                outputlist(i) = Replace(outputlist(i), GlobalVariables.CaltaTorDirectory1 & "\", String.Empty)
+                outputlist(i) = Replace(outputlist(i), GlobalVariables.CaltaTorDirectory1 & IO.Path.DirectorySeparatorChar, String.Empty)
 
 
             End If
@@ -366,7 +366,7 @@ Partial Module Code_Base
                 End If
 
 
-                fileListDrive2(i) = Replace(fileListDrive2(i), GlobalVariables.CaltaTorDirectory2 & "\", String.Empty)
+                fileListDrive2(i) = Replace(fileListDrive2(i), GlobalVariables.CaltaTorDirectory2 & IO.Path.DirectorySeparatorChar, String.Empty)
 
             End If
         Next
@@ -391,7 +391,7 @@ Partial Module Code_Base
                 End If
 
 
-                fileListDrive3(i) = Replace(fileListDrive3(i), GlobalVariables.CaltaTorDirectory3 & "\", String.Empty)
+                fileListDrive3(i) = Replace(fileListDrive3(i), GlobalVariables.CaltaTorDirectory3 & IO.Path.DirectorySeparatorChar, String.Empty)
 
             End If
         Next
@@ -529,11 +529,11 @@ Partial Module Code_Base
 
                                 'New way
                                 For j = 0 To xmlDoc.DocumentElement.ChildNodes.Count - 1
-                                    localfilename = xmlDoc.DocumentElement.ChildNodes(j).Attributes.Item("FilenameOfDocument").Value
-                                    Version = xmlDoc.DocumentElement.ChildNodes(j).Attributes.Item("Version").Value
+                                    localfilename = xmlDoc.DocumentElement.ChildNodes(j).Attributes.ItemOf("FilenameOfDocument").Value
+                                    Version = xmlDoc.DocumentElement.ChildNodes(j).Attributes.ItemOf("Version").Value
 
-                                    datestring = xmlDoc.DocumentElement.ChildNodes(j).Attributes.Item("Date_checkin").Value
-                                    Owner = xmlDoc.DocumentElement.ChildNodes(j).Attributes.Item("Owner").Value
+                                    datestring = xmlDoc.DocumentElement.ChildNodes(j).Attributes.ItemOf("Date_checkin").Value
+                                    Owner = xmlDoc.DocumentElement.ChildNodes(j).Attributes.ItemOf("Owner").Value
 
                                     CurrentVersionHistory.FileName = localfilename
                                     CurrentVersionHistory.Version = Version

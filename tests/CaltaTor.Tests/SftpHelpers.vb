@@ -70,7 +70,7 @@ Public Module Sftp
         UI.Answer(Function(f) TypeOf f Is Form_Password_CPW, Sub(f) Program.FillCPW(f, "anna", "Secret-1", "Secret-1"))
         Program.StartAndLogIn()
         UI.AnswerBox("CaltaTor - Admin not initiated", "OK")
-        Dim folder = Path.Combine(Path.GetTempPath(), "ct-" & Guid.NewGuid().ToString("N").Substring(0, 6))
+        Dim folder = Path.Combine(Path.GetTempPath(), "sftp-tests-" & Guid.NewGuid().ToString("N").Substring(0, 6))
         Directory.CreateDirectory(folder)
         Dim file = Path.Combine(folder, name & ".CaltaTor")
         AnswerNameAndPassword(name)
@@ -108,5 +108,27 @@ Public Module Sftp
     Public Sub SelectRoot()
         Program.MainForm.Tv1.SelectedNode = Nothing
         Program.MainForm.Tv1.SelectedNode = Program.MainForm.Tv1.Nodes(0)
+    End Sub
+
+    ''' <summary>Selects the listed files with these names, and only them.</summary>
+    Public Sub SelectFiles(ByVal ParamArray names() As String)
+        For Each item As ListViewItem In Program.MainForm.LstFiles.Items
+            item.Selected = names.Contains(item.Text)
+            If item.Selected Then item.Focused = True
+        Next
+    End Sub
+
+    ''' <summary>Presses keys on the file list (its KeyUp handler).</summary>
+    Public Sub Key(ByVal keys As Keys)
+        GetType(Form_CaltaTor).GetMethod("LstFiles_KeyUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Program.MainForm, {Program.MainForm, New KeyEventArgs(keys)})
+    End Sub
+
+    ''' <summary>An xdg-open first in PATH that opens nothing, so a checked-out file starts no editor.</summary>
+    Public Sub Opener()
+        Dim dir = Path.Combine(Path.GetTempPath(), "sftp-tests-opener")
+        Directory.CreateDirectory(dir)
+        File.WriteAllText(Path.Combine(dir, "xdg-open"), "#!/bin/sh" & vbLf & "exit 0" & vbLf)
+        Process.Start("chmod", "+x " & Path.Combine(dir, "xdg-open")).WaitForExit()
+        If Not Environment.GetEnvironmentVariable("PATH").StartsWith(dir) Then Environment.SetEnvironmentVariable("PATH", dir & ":" & Environment.GetEnvironmentVariable("PATH"))
     End Sub
 End Module

@@ -73,7 +73,7 @@ Public Class SftpTests
     Public Sub FileJobsOnTheServers()
         Sftp.CreateWorkspace("Cloud", False)
         Dim root = Workspace.WS_SFTP_Root(Workspace.Workspace_Current_Index)
-        Dim source = Path.Combine(Path.GetTempPath(), "ct-src-" & Guid.NewGuid().ToString("N").Substring(0, 6))
+        Dim source = Path.Combine(Path.GetTempPath(), "sftp-tests-src-" & Guid.NewGuid().ToString("N").Substring(0, 6))
         Directory.CreateDirectory(source)
         File.WriteAllText(Path.Combine(source, "plan.txt"), "the first plan")
         Dim shown As List(Of String) = Nothing
@@ -92,6 +92,46 @@ Public Class SftpTests
                 Assert.True(File.Exists(Sftp.OnServer(n, root & "\plan.txt.CaltaTorxM" & part)), n & part)
             Next
             Assert.Equal(2, Directory.GetFiles(Sftp.OnServer(n, root), "*.CaltaTorxC?").Length)
+        Next
+        ' Check out: the working copy comes back from the fragments; check in: a second version.
+        Sftp.Opener()
+        Dim working = Path.Combine(GlobalVariables.CaltaTorLocalTempWorkingDirectory, "plan.txt")
+        UI.Run(Sub()
+                   Sftp.SelectFiles("plan.txt")
+                   Sftp.Key(Keys.Control Or Keys.O)
+               End Sub)
+        Assert.Equal("the first plan", File.ReadAllText(working))
+        File.WriteAllText(working, "the second plan")
+        UI.Run(Sub()
+                   Sftp.SelectFiles("plan.txt")
+                   Sftp.Key(Keys.Control Or Keys.I)
+               End Sub)
+        Assert.False(File.Exists(working))
+        For n = 1 To 3
+            Assert.Equal(4, Directory.GetFiles(Sftp.OnServer(n, root), "*.CaltaTorxC?").Length)
+        Next
+        UI.Run(Sub()
+                   Sftp.SelectFiles("plan.txt")
+                   Sftp.Key(Keys.Control Or Keys.O)
+               End Sub)
+        Assert.Equal("the second plan", File.ReadAllText(working))
+        UI.Run(Sub()
+                   Sftp.SelectFiles("plan.txt")
+                   GetType(Form_CaltaTor).GetMethod("CheckOutCancelToolStripMenuItem_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Program.MainForm, {Program.MainForm, EventArgs.Empty})
+               End Sub)
+        ' Delete: every part leaves the servers.
+        UI.AnswerBox("CaltaTor - Delete a file", "Yes")
+        UI.Run(Sub()
+                   Sftp.SelectRoot()
+                   Sftp.SelectFiles("plan.txt")
+                   Program.MainForm.DeleteToolStripMenuItem.PerformClick()
+                   Sftp.SelectRoot()
+                   shown = Program.MainForm.LstFiles.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToList()
+               End Sub)
+        UI.ClearAnswers()
+        Assert.Empty(shown)
+        For n = 1 To 3
+            Assert.Empty(Directory.GetFiles(Sftp.OnServer(n, root), "*.CaltaTorx[MC]?"))
         Next
     End Sub
 End Class
