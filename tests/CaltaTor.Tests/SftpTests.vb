@@ -134,4 +134,34 @@ Public Class SftpTests
             Assert.Empty(Directory.GetFiles(Sftp.OnServer(n, root), "*.CaltaTorx[MC]?"))
         Next
     End Sub
+
+    <Fact>
+    Public Sub FoldersOnTheServers()
+        Sftp.CreateWorkspace("Cloud", False)
+        Dim root = Workspace.WS_SFTP_Root(Workspace.Workspace_Current_Index)
+        Dim source = Path.Combine(Path.GetTempPath(), "sftp-tests-src-" & Guid.NewGuid().ToString("N").Substring(0, 6), "Project")
+        Directory.CreateDirectory(source)
+        File.WriteAllText(Path.Combine(source, "a.txt"), "in the project")
+        FileDialogs.AnswerFolderDialog(source)
+        UI.Run(Sub()
+                   Sftp.SelectRoot()
+                   Program.MainForm.AddFolder.PerformClick()
+               End Sub)
+        UI.ClearAnswers()
+        For n = 1 To 3
+            Assert.NotEmpty(Directory.GetFiles(Sftp.OnServer(n, root & "\Project"), "a.txt.CaltaTorxM?"))
+        Next
+        UI.AnswerBox("CaltaTor - Delete a directory", "Yes")
+        UI.Run(Sub()
+                   Dim tree = Program.MainForm.Tv1
+                   tree.Nodes(0).Collapse()
+                   tree.Nodes(0).Expand()
+                   tree.SelectedNode = tree.Nodes(0).Nodes.Cast(Of TreeNode)().First(Function(t) t.Text = "Project")
+                   Program.MainForm.Directory_Delete_ToolStripMenuItem.PerformClick()
+               End Sub)
+        UI.ClearAnswers()
+        For n = 1 To 3
+            Assert.False(Directory.Exists(Sftp.OnServer(n, root & "\Project")))
+        Next
+    End Sub
 End Class
