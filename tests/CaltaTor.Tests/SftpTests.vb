@@ -164,4 +164,26 @@ Public Class SftpTests
             Assert.False(Directory.Exists(Sftp.OnServer(n, root & "\Project")))
         Next
     End Sub
+
+    <Fact>
+    Public Sub SameServerLoginTwiceIsRefused()
+        Program.FreshUser()
+        UI.Answer(Function(f) TypeOf f Is Form_Password_CPW, Sub(f) Program.FillCPW(f, "anna", "Secret-1", "Secret-1"))
+        Program.StartAndLogIn()
+        Dim before = IO.Directory.GetDirectories("/home/caltator1").Length
+        Sftp.AnswerNameAndPassword("Twice")
+        UI.AnswerBox("CaltaTor - Create SFTP Workspace Failure", "OK")
+        UI.Answer(Function(f) TypeOf f Is Form_Setup_Workspace AndAlso CType(f, Form_Setup_Workspace).WorkspaceName_Label.Text = "Twice",
+                  Sub(f)
+                      ' Servers 1 and 3 both caltator1 at 127.0.0.1.
+                      Sftp.FillSftpTab(CType(f, Form_Setup_Workspace), False, "caltator1")
+                      CType(f, Form_Setup_Workspace).Button_Save.PerformClick()
+                      CType(f, Form_Setup_Workspace).Button_Cancel.PerformClick()
+                  End Sub)
+        UI.Run(Sub() Program.MainForm.Button_Setup.PerformClick())
+        Assert.Contains(UI.Seen, Function(s) s.Contains("Use 3 different Server-Login combinations"))
+        Assert.Equal(0, Workspace.Workspace_Current_Index)
+        Assert.Equal(before, IO.Directory.GetDirectories("/home/caltator1").Length)
+        UI.ClearAnswers()
+    End Sub
 End Class
