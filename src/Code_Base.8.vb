@@ -223,7 +223,6 @@ Partial Module Code_Base
         TreeView_Populate(RootText.Show_ClickToMountWorkspace)
         GetSetCaltaTorDriveStatistics(True, True)
         Form_CaltaTor.Workspace_ComboBox.Tag = -1
-        ' The SFTP component is initialised only for SFTP workspaces.
         If Workspace_ActiveFilesystemType = FileSystemCommandType.SFTP Then Demo.CaltaTor_SFTP_InitializeSFTPComponent()
         LicenseHandling.License_Active(False)
         LicenseHandling.NewVersionHandling()
