@@ -50,29 +50,35 @@ Public Class ShareDownloadLinkTests
     <Fact>
     Public Sub TwoSharedFilesLandInTheUploadFolderWithALinkList()
         LicenseServerStandIn.EnsureRunning()
-        Program.FreshUser()
-        UI.Answer(Function(f) TypeOf f Is Form_Password_CPW, Sub(f) Program.FillCPW(f, "anna", "Secret#1", "Secret#1"))
-        Program.StartAndLogIn()
-        Dim source = Path.Combine(Path.GetTempPath(), "caltator-share-" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(source)
-        File.WriteAllText(Path.Combine(source, "plan one.txt"), "the first plan")
-        File.WriteAllBytes(Path.Combine(source, "budget.bin"), {0, 1, 2, 255, 13, 10})
-        Dim link As String = Nothing
+        FileTests.MountedWithFiles("plan one.txt", "the first plan", "budget two.txt", "budget of May")
+        AnswerUploadDialog("Plans for May")
+        UI.AnswerBox("CaltaTor - Offloading", "OK")
+        Dim link As String = Nothing, checkedOut As List(Of String) = Nothing
+        UI.Run(Sub()
+                   FileTests.SelectFiles("plan one.txt", "budget two.txt")
+                   Program.MainForm.Offload_ToolStripMenuItem.PerformClick()
+                   link = Clipboard.GetText()
+                   checkedOut = FileTests.CheckedOut()
+               End Sub)
 
-        UI.Run(Sub() link = OffloadToServer.OffloadToWeb(New ArrayList({Path.Combine(source, "plan one.txt"), Path.Combine(source, "budget.bin")}), 24, "Plans for May"))
-
+        Assert.Equal(0, UI.Pending())
         Dim m = Regex.Match(link, "^https://license\.vendor\.example/up/linklist\.aspx\?file=(\w+)/(linklist\.html)$")
         Assert.True(m.Success, link)
         Dim folder = Path.Combine(LicenseServerStandIn.UploadFolder, m.Groups(1).Value)
         Assert.Equal("the first plan", File.ReadAllText(Path.Combine(folder, "plan one.txt")))
-        Assert.Equal(New Byte() {0, 1, 2, 255, 13, 10}, File.ReadAllBytes(Path.Combine(folder, "budget.bin")))
+        Assert.Equal("budget of May", File.ReadAllText(Path.Combine(folder, "budget two.txt")))
         Dim linkList = File.ReadAllText(Path.Combine(folder, m.Groups(2).Value))
         Assert.Contains("https://license.vendor.example/up/download.aspx?file=" & m.Groups(1).Value & "/plan one.txt", linkList)
-        Assert.Contains("https://license.vendor.example/up/download.aspx?file=" & m.Groups(1).Value & "/budget.bin", linkList)
+        Assert.Contains("https://license.vendor.example/up/download.aspx?file=" & m.Groups(1).Value & "/budget two.txt", linkList)
         Dim upload = File.ReadAllLines(folder & ".upload")
         Assert.Contains("expirationdateinh@24", upload)
         Assert.Contains("uploadmemo@Plans for May", upload)
         Assert.Contains(upload, Function(l) l.StartsWith("activated@"))
+        ' The check-outs for the upload are cancelled: no working copy, no lock.
+        Assert.Empty(checkedOut)
+        Assert.False(File.Exists(Path.Combine(GlobalVariables.CaltaTorLocalTempWorkingDirectory, "plan one.txt")))
+        Dim locks = Path.Combine(Workspace.WS_CaltaTor_FragmentDirectory1(Workspace.Workspace_Current_Index), ".CaltaTor.Checkout")
+        Assert.Empty(Directory.GetFiles(locks))
     End Sub
 
     <Fact>
