@@ -7,35 +7,25 @@ Public Class ShareDownloadLinkTests
         Return If(Directory.Exists(LicenseServerStandIn.UploadFolder), Directory.GetDirectories(LicenseServerStandIn.UploadFolder), New String() {})
     End Function
 
-    ''' <summary>
-    ''' Logs in and sets what a mounted single-user workspace gives the file list: a workspace
-    ''' index, the local user as its administrator, and the listed files selected.
-    ''' </summary>
+    ''' <summary>A mounted workspace with this many files in its top folder, all of them selected.</summary>
     Private Shared Sub StartWithSelectedFiles(ByVal count As Integer)
         LicenseServerStandIn.EnsureRunning()
-        Program.FreshUser()
-        UI.Answer(Function(f) TypeOf f Is Form_Password_CPW, Sub(f) Program.FillCPW(f, "anna", "Secret#1", "Secret#1"))
-        Program.StartAndLogIn()
+        Dim root = FileTests.Mounted()
+        Dim files = FileTests.Sources(root, Enumerable.Range(1, count).SelectMany(Function(i) {"file " & i & ".txt", "text " & i}).ToArray())
+        If count > 5 Then UI.AnswerBox("CaltaTor - Directory and File selection", "Yes")
+        Dim selected As Integer
         UI.Run(Sub()
-                   Workspace.Workspace_Current_Index = 1
-                   UserIdentityRecord.LocalUser.UIR_Role = CaltaTor_UserRoles.Admin
-                   MainForm.LstFiles.Items.Clear()
-                   For i = 1 To count
-                       MainForm.LstFiles.Items.Add("file " & i & ".txt").Selected = True
-                   Next
+                   FileTests.SelectRoot()
+                   FileTests.Drop(False, files)
+                   FileTests.SelectRoot()
+                   FileTests.SelectFiles(FileTests.Listed().ToArray())
+                   selected = MainForm.LstFiles.SelectedItems.Count
                End Sub)
+        Assert.Equal(count, selected)
     End Sub
 
     Private Shared Sub ShareSelected()
-        Try
-            UI.Run(Sub() MainForm.Offload_ToolStripMenuItem.PerformClick())
-        Finally
-            UI.Run(Sub()
-                       MainForm.LstFiles.Items.Clear()
-                       Workspace.Workspace_Current_Index = 0
-                       UserIdentityRecord.LocalUser.UIR_Role = 0
-                   End Sub)
-        End Try
+        UI.Run(Sub() MainForm.Offload_ToolStripMenuItem.PerformClick())
     End Sub
 
     ''' <summary>Fills the upload dialog and starts the upload once the answer has returned, so the dialogs that follow are answered too.</summary>
@@ -56,7 +46,7 @@ Public Class ShareDownloadLinkTests
         Dim link As String = Nothing, checkedOut As List(Of String) = Nothing
         UI.Run(Sub()
                    FileTests.SelectFiles("plan one.txt", "budget two.txt")
-                   Program.MainForm.Offload_ToolStripMenuItem.PerformClick()
+                   MainForm.Offload_ToolStripMenuItem.PerformClick()
                    link = Clipboard.GetText()
                    checkedOut = FileTests.CheckedOut()
                End Sub)
