@@ -482,7 +482,7 @@ Partial Module Code_Base
         FilePathFileName = System.IO.Path.GetFileName(SourcePathFile)
 
         If DirectoryPath_rel.Length > 0 Then
-            If DirectoryPath_rel(0) = "\" Then DirectoryPath_rel = DirectoryPath_rel.Remove(0, 1)
+            If DirectoryPath_rel(0) = "\" Or DirectoryPath_rel(0) = "/" Then DirectoryPath_rel = DirectoryPath_rel.Remove(0, 1)
         End If
 
 

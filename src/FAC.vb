@@ -740,12 +740,12 @@ Module FAC
             ' A directory that is a prefix of a later one therefore shadows it.
             match = Left(path, subpath.Length) = subpath
             If match = True Then
-                ' Only the first occurrence is replaced, and then one leading backslash is
+                ' Only the first occurrence is replaced, and then one leading separator is
                 ' dropped, so the backend gets a relative path. For example, with fragment
                 ' directory 1 set to "SFTP1\store", the path "SFTP1\store\docs\a.txt" becomes
                 ' "docs\a.txt" with DriveNumber 1.
                 path = Replace(path, subpath, String.Empty, 1, 1, CompareMethod.Binary)
-                If path <> String.Empty AndAlso path(0) = "\" Then path = path.Remove(0, 1)
+                If path <> String.Empty AndAlso (path(0) = "\" Or path(0) = "/") Then path = path.Remove(0, 1)
                 DriveNumber = 1
                 Return st
             End If
@@ -756,7 +756,7 @@ Module FAC
             match = Left(path, subpath.Length) = subpath
             If match = True Then
                 path = Replace(path, subpath, String.Empty, 1, 1, CompareMethod.Binary)
-                If path <> String.Empty AndAlso path(0) = "\" Then path = path.Remove(0, 1)
+                If path <> String.Empty AndAlso (path(0) = "\" Or path(0) = "/") Then path = path.Remove(0, 1)
                 DriveNumber = 2
                 Return st
             End If
@@ -767,7 +767,7 @@ Module FAC
             match = Left(path, subpath.Length) = subpath
             If match = True Then
                 path = Replace(path, subpath, String.Empty, 1, 1, CompareMethod.Binary)
-                If path <> String.Empty AndAlso path(0) = "\" Then path = path.Remove(0, 1)
+                If path <> String.Empty AndAlso (path(0) = "\" Or path(0) = "/") Then path = path.Remove(0, 1)
                 DriveNumber = 3
                 Return st
             End If

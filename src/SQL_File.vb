@@ -565,7 +565,9 @@ Module SQL_File
                                 rdpath = ""
                         End Select
 
-                        rdpath = SmartPathCombine(formattedstring, rdpath)
+                        ' rdpath starts with "\", the separator callers strip after the drive
+                        ' root (Path.Combine would put "/" there under Mono on Linux).
+                        rdpath = formattedstring & rdpath
                         ResultList.Add(rdpath)
                     End If
                 Loop
