@@ -219,8 +219,14 @@ Partial Module Code_Base
                 'Open Document
                 Try
                     ' Process.Start with a file path opens it in the application associated with
-                    ' its extension. If that throws, the lock is removed again.
-                    System.Diagnostics.Process.Start(_actionResult)
+                    ' its extension (under Mono on Linux through xdg-open, which Mono's
+                    ' Process.Start does not call for a document). If that throws, the lock is
+                    ' removed again.
+                    If Environment.OSVersion.Platform = PlatformID.Unix Then
+                        System.Diagnostics.Process.Start("xdg-open", """" & _actionResult & """")
+                    Else
+                        System.Diagnostics.Process.Start(_actionResult)
+                    End If
                     'ok
                     Form_CaltaTor.ListView_CheckOutDocuments.Items.Add(Filename_CheckOut.ToString)
                     Checkout_Sucessful = True
@@ -629,9 +635,9 @@ Partial Module Code_Base
         End If
 
         If RelativePath <> String.Empty Then
-            ' A leading backslash is dropped so that \a\b.doc and a\b.doc encrypt to the same lock
+            ' A leading separator is dropped so that \a\b.doc and a\b.doc encrypt to the same lock
             ' filename.
-            If RelativePath.Chars(0) = "\" Then
+            If RelativePath.Chars(0) = "\" Or RelativePath.Chars(0) = "/" Then
                 'remove the prepending Backslash - if it is here
                 RelativePath = RelativePath.Remove(0, 1)
             End If
