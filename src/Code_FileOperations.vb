@@ -2764,6 +2764,10 @@ ExitCreateMetadata:
                             Form_CaltaTor.ImageList_doc_extensions.Images.Add(filename_aussertion, fileBitmap)
                             info = imageindex
                             imageindex = imageindex + 1
+                            ' The icon handle from SHGetFileInfo must be released; ToBitmap has
+                            ' already copied the image. It is released inside this Try, as under
+                            ' Mono neither Windows DLL exists.
+                            DestroyIcon(shellFileInfo.hIcon)
                         Catch ex As Exception
                             info = 0
                         End Try
@@ -2786,9 +2790,6 @@ ExitCreateMetadata:
                     Filename = IO.Path.GetFileName(filepathfilename)
                     itm5 = Form_CaltaTor.LstFiles.Items.Add(Filename, info)
                     itm5.Tag = filepathfilename
-                    ' The icon handle from SHGetFileInfo must be released; ToBitmap has already
-                    ' copied the image.
-                    DestroyIcon(shellFileInfo.hIcon)
 
                 End If
             Next
@@ -3071,9 +3072,9 @@ ExitCreateMetadata:
             Select Case storetype
                 Case FileSystemCommandType.OperatingSystem
                     Try
-                        ' Only the drive root is probed, so "D:\Docs\x" tests "D:\". A path
-                        ' shorter than 3 characters throws and counts as not ready.
-                        DirName = TestDir.Substring(0, 3)
+                        ' Only the drive root is probed, so "D:\Docs\x" tests "D:\" (and
+                        ' "/tmp/x" tests "/"). A path with no root throws and counts as not ready.
+                        DirName = IO.Path.GetPathRoot(TestDir)
                         dp = New IO.DirectoryInfo(DirName)
                         dp.GetDirectories()
                     Catch ExceptionReason
