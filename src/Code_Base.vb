@@ -85,6 +85,9 @@ Partial Module Code_Base
 
         ' Go through FilePathFile array and add each File.
 
+        ' Reset as the other long runs do: an interrupt left by an earlier dialog would stop each
+        ' hosted upload after its first chunk.
+        GlobalInterrupt = False
         FolderCounter_Total = FilePathList.Count
         ' This is a snapshot taken before the loop. HandleErrorsDuringAddFile reports only the
         ' increase, e.g. 4 before and 7 after shows "3 issue(s)".
