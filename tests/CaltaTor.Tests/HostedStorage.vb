@@ -71,7 +71,7 @@ Public Module HostedStorage
     ''' Runs the set-up as it goes on once the storage licence is accepted (password into the set-up
     ''' slot, coordinates given, workspace settings written). Runs on the forms' thread.
     ''' </summary>
-    Public Function Create(ByVal name As String, ByVal root As String) As Boolean
+    Public Function Create(ByVal name As String, ByVal root As String, Optional ByVal answer As Action = Nothing) As Boolean
         Workspace.Workspace_Action = WorkspaceAction.CreateNew
         Workspace.Workspace_DPW_Action = PasswordAction.DPWSet
         Workspace.Workspace_Current_Index = 0
@@ -79,6 +79,7 @@ Public Module HostedStorage
         Dim hash = Code_Password.Password_Generate_fromTextAndKeyfiles("Disk#Pass1", {})
         Assert.True(Code_Password.Password_HandleProcess_DPW(hash, True, {}, "Disk#Pass1"))
         AcceptedStorageAnswer()
+        If answer IsNot Nothing Then answer()
         Return Code_FileOperations.Workspace_Write_Settings(name, Workspace_Hoster.CaltaTor, StorageTabTypeSelectionValues.CaltaTor, Licence, root)
     End Function
 
@@ -110,6 +111,23 @@ Public Module HostedStorage
                End Sub)
         Return slot
     End Function
+
+    ''' <summary>
+    ''' Runs a handler of the main form as its click does (called directly: under Mono the main
+    ''' window can stay disabled after the log-in dialog, so PerformClick would not reach it).
+    ''' </summary>
+    Public Sub Handler(ByVal name As String)
+        GetType(Form_CaltaTor).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Program.MainForm, {Program.MainForm, EventArgs.Empty})
+    End Sub
+
+    ''' <summary>Waits until the check holds (the log uploads run on threads of their own).</summary>
+    Public Sub WaitFor(ByVal check As Func(Of Boolean))
+        Dim until = Now.AddSeconds(15)
+        Do Until check()
+            If Now > until Then Assert.True(check(), "waited 15 s")
+            Threading.Thread.Sleep(200)
+        Loop
+    End Sub
 
     ''' <summary>Selects one file of the file list, as a click does.</summary>
     Public Sub SelectFile(ByVal name As String)

@@ -40,9 +40,7 @@ Public Class HostedStorageTests
                   End Sub)
         HostedStorage.AnswerBoxNoting("CaltaTor", "OK")
         UI.Answer(Function(f) TypeOf f Is Form_Password_DPW AndAlso HostedStorage.BoxTexts.Count > 0, Sub(f) CType(f, Form_Password_DPW).Cancel_Button.PerformClick())
-        ' The Setup button's handler (called directly: under Mono the main window can stay disabled
-        ' after the log-in dialog, so PerformClick would not reach it).
-        UI.Run(Sub() GetType(Form_CaltaTor).GetMethod("Button_Setup_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Program.MainForm, {Program.MainForm.Button_Setup, EventArgs.Empty}))
+        UI.Run(Sub() HostedStorage.Handler("Button_Setup_Click"))
         Assert.Equal({"Please enter a valid CaltaTor storage license."}, HostedStorage.BoxTexts)
 
         ' The storage check the set-up's Save runs asks the server only for a licence that decodes;
@@ -131,5 +129,149 @@ Public Class HostedStorageTests
                End Sub)
         Assert.Equal(copyName, listed)
         Assert.Equal(Sorted(Parts(copyName, "M"), Parts(copied, "C")), HostedStorage.Rows(root))
+    End Sub
+
+    <Fact>
+    Public Sub FolderJobsOnAHostedWorkspaceLandInTheTable()
+        Dim folder As String = Nothing
+        Dim root = HostedStorage.Begin(folder)
+        HostedStorage.CreateAndMount(root, folder)
+        For Each name In {"Docs", "Inbox"}
+            Directory.CreateDirectory(Path.Combine(folder, name))
+            File.WriteAllText(Path.Combine(folder, name, name.ToLower() & ".txt"), "in " & name)
+        Next
+        Dim folderRows = "file_name = '' and file_pathname not like '.CaltaTor.%'"
+        Dim tree = Function(node As TreeNode) As String
+                       Code_FileOperations.GetFolders(node)
+                       Return String.Join(",", node.Nodes.Cast(Of TreeNode)().Select(Function(n) n.Text))
+                   End Function
+
+        ' Create: folders dropped on the file list are added with their files.
+        Dim folders As String = Nothing
+        UI.Run(Sub()
+                   Assert.True(Code_Base.DragDropHandle({Path.Combine(folder, "Docs"), Path.Combine(folder, "Inbox")}, False))
+                   folders = tree(Program.MainForm.Tv1.Nodes(0))
+               End Sub)
+        Assert.Equal("Docs,Inbox", folders)
+        Assert.Equal({"1|Docs", "1|Inbox", "2|Docs", "2|Inbox", "3|Docs", "3|Inbox"}, HostedStorage.Rows(root, folderRows))
+        Assert.Equal(12, HostedStorage.Rows(root, "file_path = 'Docs'").Count)
+
+        ' Rename Docs to Papers, then move Inbox into Papers.
+        HostedStorage.AnswerInput("CaltaTor - Folder rename", "Papers")
+        UI.Run(Sub()
+                   Code_FileOperations.TreeZoom_Folder("Docs")
+                   Program.MainForm.RenameDirectoryToolStripMenuItem1.PerformClick()
+                   Code_FileOperations.TreeZoom_Folder("Inbox")
+                   Program.MainForm.CutFolder_ToolStripMenuItem.PerformClick()
+                   Code_FileOperations.TreeZoom_Folder("Papers")
+                   Program.MainForm.PasteFolder_ToolStripMenuItem.PerformClick()
+                   folders = tree(Program.MainForm.Tv1.Nodes(0)) & "/" & tree(Program.MainForm.Tv1.Nodes(0).Nodes(0))
+               End Sub)
+        Assert.Equal("Papers/Inbox", folders)
+        Assert.Equal(12, HostedStorage.Rows(root, "file_path = 'Papers'").Count)
+        Assert.Equal(12, HostedStorage.Rows(root, "file_path = 'Papers/Inbox'").Count)
+        Assert.Empty(HostedStorage.Rows(root, "file_path in ('Docs', 'Inbox')"))
+
+        ' Delete Papers with all it holds.
+        UI.AnswerBox("CaltaTor - Delete a directory", "Yes")
+        UI.Run(Sub()
+                   Code_FileOperations.TreeZoom_Folder("Papers")
+                   Program.MainForm.Directory_Delete_ToolStripMenuItem.PerformClick()
+                   folders = tree(Program.MainForm.Tv1.Nodes(0))
+               End Sub)
+        Assert.Equal("", folders)
+        ' What stays is each added folder's own row (parent ""): the given SQL of rename, move and
+        ' delete changes the rows below a folder, and nothing reads a folder row back.
+        Assert.Equal(HostedStorage.Rows(root, folderRows), HostedStorage.Rows(root))
+    End Sub
+
+    <Fact>
+    Public Sub DriveStatisticsReachTheDatabase()
+        Dim folder As String = Nothing
+        Dim root = HostedStorage.Begin(folder)
+        Dim slot = HostedStorage.CreateAndMount(root, folder)
+        Dim warning As Boolean
+        Dim failures = Function() Program.MainForm.ListView_AuditTrail.Items.Cast(Of ListViewItem)().Count(Function(i) i.SubItems(2).Text = "Drive Availability Test" AndAlso i.SubItems(3).Text = "Failed")
+        Dim failed As Integer
+        UI.Run(Sub()
+                   HostedStorage.Handler("UpdateStats_Click")
+                   warning = Program.MainForm.DriveStatusGlobalWarning_PictureBox.Visible
+                   failed = failures()
+               End Sub)
+        Assert.False(warning)
+        Assert.Equal(0, failed)
+        ' The second storage place refuses the login: its probe fails and the warning shows.
+        UI.Run(Sub()
+                   Workspace.WS_sftp_Password2(slot) = "not the password"
+                   HostedStorage.Handler("UpdateStats_Click")
+                   warning = Program.MainForm.DriveStatusGlobalWarning_PictureBox.Visible
+                   failed = failures()
+                   Workspace.WS_sftp_Password2(slot) = "pw_caltator_sql2"
+               End Sub)
+        Assert.True(warning)
+        Assert.Equal(1, failed)
+    End Sub
+
+    <Fact>
+    Public Sub AuditLogUploadReplacesTheEarlierCopy()
+        Dim folder As String = Nothing
+        Dim root = HostedStorage.Begin(folder)
+        Dim slot = HostedStorage.CreateAndMount(root, folder)
+        Dim name = GlobalVariables.StartDateTime & "_" & GlobalVariables.LogRandomAppendix & "_" & GlobalVariables.FileExtension_Logfile
+        Dim snapshot = Path.Combine(GlobalVariables.CaltaTorLocalTempWorkingDirectory, name)
+        Dim copies = Function() HostedStorage.Rows(root, "file_pathname = '.CaltaTor.Logfiles/" & name & "'", "concat(servernr, '|', convert(file_content using utf8mb4))")
+        Dim uploaded = Function()
+                           Dim text = File.ReadAllText(snapshot)
+                           Return copies().SequenceEqual({"1|" & text, "2|" & text, "3|" & text})
+                       End Function
+        HostedStorage.WaitFor(uploaded)
+        Dim before = File.ReadAllText(snapshot)
+        UI.Run(Sub() Code_Logfiles.LogFileAddEntry_main("Audit check", 1, "plan.txt", CStr(slot)))
+        Assert.StartsWith(before, File.ReadAllText(snapshot))
+        HostedStorage.WaitFor(uploaded)
+        Assert.Contains(";Audit check;plan.txt", copies()(0))
+    End Sub
+
+    <Fact>
+    Public Sub LargeFileLandsWholeAfterTheAnalyzeDialogWasClosed()
+        Dim folder As String = Nothing
+        Dim root = HostedStorage.Begin(folder)
+        HostedStorage.CreateAndMount(root, folder)
+        ' Closing the Analyze dialog sets GlobalInterrupt, which the add-files path never resets.
+        UI.Answer(Function(f) TypeOf f Is Form_Consistency_Check, Sub(f) CType(f, Form_Consistency_Check).Close_form_Button.PerformClick())
+        UI.Run(Sub() HostedStorage.Handler("analyze_Button_Click"))
+        Dim big = Path.Combine(folder, "big.bin")
+        Dim bytes(1500000) As Byte
+        Dim random As New Random(7)
+        random.NextBytes(bytes)
+        File.WriteAllBytes(big, bytes)
+        UI.Run(Sub() Assert.True(Code_Base.DragDropHandle({big}, False)))
+        ' Each third (500 KB) goes up in 256 KB chunks; every row holds all of its bytes.
+        Dim sizes = HostedStorage.Rows(root, "file_pathname like '%.CaltaTorxC_'", "concat(file_size_Byte, '=', length(file_content))")
+        Assert.Equal(6, sizes.Count)
+        Assert.All(sizes, Sub(s) Assert.True(s.Split("="c)(0) = s.Split("="c)(1) AndAlso CLng(s.Split("="c)(1)) > 262144, s))
+        UI.Run(Sub()
+                   HostedStorage.SelectFile("big.bin")
+                   Program.MainForm.CheckOutToolStripMenuItem.PerformClick()
+               End Sub)
+        Assert.Equal(bytes, File.ReadAllBytes(Path.Combine(GlobalVariables.CaltaTorLocalTempWorkingDirectory, "big.bin")))
+    End Sub
+
+    <Fact>
+    Public Sub CreationNeedsThreeDistinctReachableStoragePlaces()
+        Dim folder As String = Nothing
+        Dim root = HostedStorage.Begin(folder)
+        Dim created As Boolean = True
+        ' Two storage places with the same address and login are refused before any server is asked.
+        HostedStorage.AnswerBoxNoting("CaltaTor - Create SFTP Workspace Failure", "OK")
+        UI.Run(Sub() created = HostedStorage.Create("Twice" & root, root, Sub() GlobalVariables.CaltaTorStorage_Server_Login(3) = "caltator_sql1"))
+        Assert.False(created)
+        ' A storage place that refuses the login stops the creation too.
+        HostedStorage.AnswerBoxNoting("CaltaTor - Creating workspace failure", "OK")
+        UI.Run(Sub() created = HostedStorage.Create("Refused" & root, root, Sub() GlobalVariables.CaltaTorStorage_Server_Password(3) = "not the password"))
+        Assert.False(created)
+        Assert.Equal({"Use 3 different Server-Login combinations. Try again", "Workspace failed. "}, HostedStorage.BoxTexts)
+        Assert.DoesNotContain(UI.Seen, Function(t) t.StartsWith("DialogForm:"))
+        Assert.Empty(Directory.GetFiles(folder))
     End Sub
 End Class
