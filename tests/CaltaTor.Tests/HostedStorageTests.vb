@@ -118,7 +118,8 @@ Public Class HostedStorageTests
                    Program.MainForm.PasteToolStripMenuItem.PerformClick()
                    listed = HostedStorage.Listed()
                End Sub)
-        Dim copyName = listed.Split(","c).Single(Function(n) n <> "notes.txt")
+        Assert.Equal("notes.txt,notes (2).txt", listed)
+        Dim copyName = "notes (2).txt"
         rows = HostedStorage.Rows(root)
         Dim copied = ContentNames(rows).Single(Function(n) n <> first AndAlso n <> second)
         Assert.Equal(Sorted(Parts("notes.txt", "M"), Parts(copyName, "M"), Parts(first, "C"), Parts(second, "C"), Parts(copied, "C")), rows)
@@ -191,15 +192,15 @@ Public Class HostedStorageTests
         Dim root = HostedStorage.Begin(folder)
         Dim slot = HostedStorage.CreateAndMount(root, folder)
         Dim warning As Boolean
-        Dim failures = Function() Program.MainForm.ListView_AuditTrail.Items.Cast(Of ListViewItem)().Count(Function(i) i.SubItems(2).Text = "Drive Availability Test" AndAlso i.SubItems(3).Text = "Failed")
-        Dim failed As Integer
+        Dim failures = Function() Program.MainForm.ListView_AuditTrail.Items.Cast(Of ListViewItem)().Where(Function(i) i.SubItems(2).Text = "Drive Availability Test" AndAlso i.SubItems(3).Text = "Failed").Select(Function(i) i.SubItems(4).Text).ToList()
+        Dim failed As List(Of String) = Nothing
         UI.Run(Sub()
                    HostedStorage.Handler("UpdateStats_Click")
                    warning = Program.MainForm.DriveStatusGlobalWarning_PictureBox.Visible
                    failed = failures()
                End Sub)
         Assert.False(warning)
-        Assert.Equal(0, failed)
+        Assert.Empty(failed)
         ' The second storage place refuses the login: its probe fails and the warning shows.
         UI.Run(Sub()
                    Workspace.WS_sftp_Password2(slot) = "not the password"
@@ -209,7 +210,7 @@ Public Class HostedStorageTests
                    Workspace.WS_sftp_Password2(slot) = "pw_caltator_sql2"
                End Sub)
         Assert.True(warning)
-        Assert.Equal(1, failed)
+        Assert.Equal({"WS" & root & ":" & GlobalVariables.CaltaTorDirectory2}, failed)
     End Sub
 
     <Fact>
@@ -240,6 +241,8 @@ Public Class HostedStorageTests
         ' Closing the Analyze dialog sets GlobalInterrupt, which the add-files path never resets.
         UI.Answer(Function(f) TypeOf f Is Form_Consistency_Check, Sub(f) CType(f, Form_Consistency_Check).Close_form_Button.PerformClick())
         UI.Run(Sub() HostedStorage.Handler("analyze_Button_Click"))
+        Assert.Contains(UI.Seen, Function(t) t.StartsWith("Form_Consistency_Check:"))
+        Assert.True(GlobalVariables.GlobalInterrupt)
         Dim big = Path.Combine(folder, "big.bin")
         Dim bytes(1500000) As Byte
         Dim random As New Random(7)
