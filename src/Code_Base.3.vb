@@ -630,9 +630,9 @@ Partial Module Code_Base
         End If
 
         If RelativePath <> String.Empty Then
-            ' A leading backslash is dropped so that \a\b.doc and a\b.doc encrypt to the same lock
+            ' A leading separator is dropped so that \a\b.doc and a\b.doc encrypt to the same lock
             ' filename.
-            If RelativePath.Chars(0) = IO.Path.DirectorySeparatorChar Then
+            If RelativePath.Chars(0) = "\" Or RelativePath.Chars(0) = "/" Then
                 'remove the prepending Backslash - if it is here
                 RelativePath = RelativePath.Remove(0, 1)
             End If

@@ -2768,6 +2768,10 @@ ExitCreateMetadata:
                             Form_CaltaTor.ImageList_doc_extensions.Images.Add(filename_aussertion, fileBitmap)
                             info = imageindex
                             imageindex = imageindex + 1
+                            ' The icon handle from SHGetFileInfo must be released; ToBitmap has
+                            ' already copied the image. It is released inside this Try, as under
+                            ' Mono neither Windows DLL exists.
+                            DestroyIcon(shellFileInfo.hIcon)
                         Catch ex As Exception
                             info = 0
                         End Try
