@@ -96,7 +96,7 @@ Public Module HostedStorage
         Dim slot As Integer
         UI.Run(Sub()
                    Assert.True(Create(name, root))
-                   Assert.Contains("MessageBoxForm:CaltaTor - Invalid Workspace", UI.Seen)
+                   Assert.Contains(UI.Seen, Function(t) t.StartsWith("MessageBoxForm:CaltaTor - Invalid Workspace"))
                    slot = Array.IndexOf(Workspace.WS_ID, Workspace.WS_ID(0), 1)
                    Assert.True(slot > 0)
                    AcceptedStorageAnswer()

@@ -48,6 +48,8 @@ Public Module Sftp
             boxes(i)(3).Text = "pw_" & users(i)
         Next
         f.SFTP_UseLocalCache_CheckBox.Checked = useLocalCache
+        ' A single-user workspace, whatever an earlier set-up chose.
+        f.TeamFunctionsDisabledRadioButton.Checked = True
     End Sub
 
     ''' <summary>Answers the workspace name and password, then takes the expert set-up.</summary>
