@@ -565,9 +565,7 @@ Module SQL_File
                                 rdpath = ""
                         End Select
 
-                        ' rdpath starts with "\", the separator callers strip after the drive
-                        ' root (Path.Combine would put "/" there under Mono on Linux).
-                        rdpath = formattedstring & rdpath
+                        rdpath = SmartPathCombine(formattedstring, rdpath)
                         ResultList.Add(rdpath)
                     End If
                 Loop
