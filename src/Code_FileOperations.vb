@@ -1040,11 +1040,11 @@ Public Module Code_FileOperations
         Select Case storetype
             Case (FileSystemCommandType.SFTP And DoItQuickAndDirty) 'for SFTP: if drive is online true; if drive offline true
                 ready = Demo.CaltaTor_SFTP_AreWeOnline(DriveNr, Workspace.Workspace_Current_Index)
-                avgAccessTime = 0
+                avgAccessTime = If(ready, 0, -1) ' a drive that did not answer is offline, not fast
             Case (FileSystemCommandType.CaltaTorSQL And DoItQuickAndDirty)
                 'for CaltaTor: if drive is online true; if drive offline true
                 ready = SQL_File.SQL_PingOneServer(DriveNr, Workspace.Workspace_Current_Index)
-                avgAccessTime = 0
+                avgAccessTime = If(ready, 0, -1)
             Case Else
                 ' The full test writes and times a small file on the drive.
                 ready = DrivePerformanceInSec(SpeedPathFilename, avgAccessTime)

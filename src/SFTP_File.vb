@@ -545,8 +545,8 @@ Module SFTP_File
     End Function
 
     ''' <summary>
-    ''' The return value is ErrorSet, so True means failure. When the active filesystem is not SFTP,
-    ''' nothing is done and False is returned.
+    ''' The return value is ErrorSet, so True means failure. When the active filesystem is neither
+    ''' SFTP nor hosted storage, nothing is done and False is returned.
     ''' </summary>
     Function SFTP_reconnect() As Boolean
         Dim ErrorSet As Boolean = False
@@ -564,6 +564,12 @@ Module SFTP_File
                 Code_FileOperations.GetSetCaltaTorDriveStatistics(True, True)
             End If
 
+        ElseIf Workspace.Workspace_ActiveFilesystemType = FileSystemCommandType.CaltaTorSQL Then
+            ' Hosted storage keeps no session: reconnecting pings the three servers, and the drive
+            ' statistics show which of them answered.
+            Dim ServersAnswered As Integer
+            ErrorSet = Not SQL_File.SQL_PingAllServers(Workspace.Workspace_Current_Index, ServersAnswered)
+            Code_FileOperations.GetSetCaltaTorDriveStatistics(True, True)
         End If
 
         Return ErrorSet

@@ -187,7 +187,7 @@ Public Class HostedStorageTests
     End Sub
 
     <Fact>
-    Public Sub DriveStatisticsReachTheDatabase()
+    Public Sub DriveStatisticsAndReconnectReachTheDatabase()
         Dim folder As String = Nothing
         Dim root = HostedStorage.Begin(folder)
         Dim slot = HostedStorage.CreateAndMount(root, folder)
@@ -201,11 +201,13 @@ Public Class HostedStorageTests
                End Sub)
         Assert.False(warning)
         Assert.Empty(failed)
-        ' The second storage place refuses the login: its probe fails and the warning shows.
+        ' The second storage place refuses the login: Reconnect's ping fails and the warning shows;
+        ' Update's probe fails too.
         UI.Run(Sub()
                    Workspace.WS_sftp_Password2(slot) = "not the password"
-                   HostedStorage.Handler("UpdateStats_Click")
+                   HostedStorage.Handler("Reconnect_Button_Click")
                    warning = Program.MainForm.DriveStatusGlobalWarning_PictureBox.Visible
+                   HostedStorage.Handler("UpdateStats_Click")
                    failed = failures()
                    Workspace.WS_sftp_Password2(slot) = "pw_caltator_sql2"
                End Sub)

@@ -14,6 +14,12 @@ Public Module Program
                    For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
                        f.Dispose()
                    Next
+                   ' The hidden default instances too (a dialog keeps its last choices), as in a new process.
+                   Dim forms = CaltaTor.My.MyProject.Forms
+                   For Each slot In forms.GetType().GetFields().Where(Function(x) GetType(Form).IsAssignableFrom(x.FieldType))
+                       If slot.GetValue(forms) IsNot Nothing Then CType(slot.GetValue(forms), Form).Dispose()
+                       slot.SetValue(forms, Nothing)
+                   Next
                    Try
                        DefaultSettings()
                    Catch broken As System.Configuration.ConfigurationErrorsException

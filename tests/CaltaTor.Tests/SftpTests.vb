@@ -186,4 +186,52 @@ Public Class SftpTests
         Assert.Equal(before, IO.Directory.GetDirectories("/home/caltator1").Length)
         UI.ClearAnswers()
     End Sub
+
+    <Fact>
+    Public Sub SyncCopiesNewFilesBothWaysAndShowsEachServersState()
+        Sftp.CreateWorkspace("Cached", True)
+        Dim index = Workspace.Workspace_Current_Index
+        Dim root = Workspace.WS_SFTP_Root(index)
+        Dim source = Path.Combine(Path.GetTempPath(), "sftp-tests-src-" & Guid.NewGuid().ToString("N").Substring(0, 6))
+        Directory.CreateDirectory(source)
+        File.WriteAllText(Path.Combine(source, "plan.txt"), "the first plan")
+        ' The fragments land in the local sync folders first, and on no server.
+        UI.Run(Sub()
+                   Sftp.SelectRoot()
+                   Sftp.Drop(Path.Combine(source, "plan.txt"))
+               End Sub)
+        Dim local = Function(n As Integer) Replace({"", Workspace.WS_CaltaTor_FragmentDirectory1(index), Workspace.WS_CaltaTor_FragmentDirectory2(index), Workspace.WS_CaltaTor_FragmentDirectory3(index)}(n), "SYNC" & n, GlobalVariables.UploadDirectoryRoot)
+        For n = 1 To 3
+            Assert.Equal(2, Directory.GetFiles(local(n), "plan.txt.CaltaTorxM?").Length)
+            Assert.Empty(Directory.GetFiles(Sftp.OnServer(n, root), "plan.txt.*"))
+        Next
+        ' Sync uploads them; a part that appears on a server later comes down with the next sync.
+        Sync()
+        Dim names = Function(folder As String) String.Join(",", Directory.GetFiles(folder, "*.CaltaTorx[MC]?").Select(AddressOf Path.GetFileName).OrderBy(Function(f) f))
+        For n = 1 To 3
+            Assert.Equal(names(local(n)), names(Sftp.OnServer(n, root)))
+        Next
+        Dim late = Sftp.OnServer(2, root & "\late.txt.CaltaTorxMA")
+        File.WriteAllText(late, "from elsewhere")
+        File.SetLastWriteTime(late, Now.AddMinutes(1))
+        Sync()
+        Assert.Equal("from elsewhere", File.ReadAllText(Path.Combine(local(2), "late.txt.CaltaTorxMA")))
+    End Sub
+
+    ''' <summary>The Sync button; waits until each server's label says its sync is done.</summary>
+    Private Shared Sub Sync()
+        For n = 1 To 3
+            GlobalVariables.Sync_message_storage(n) = ""
+        Next
+        UI.Run(Sub() GetType(Form_CaltaTor).GetMethod("Button7_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Program.MainForm, {Program.MainForm.Button7, EventArgs.Empty}))
+        Dim shown As String() = Nothing
+        Dim until = Now.AddSeconds(60)
+        Do
+            UI.Run(Sub()
+                       UI.Pump(1100)
+                       shown = {Program.MainForm.Sync_message_storage1_Label.Text, Program.MainForm.Sync_message_storage2_Label.Text, Program.MainForm.Sync_message_storage3_Label.Text}
+                   End Sub)
+        Loop Until shown.All(Function(t) t = "done") OrElse Now > until
+        Assert.Equal({"done", "done", "done"}, shown)
+    End Sub
 End Class

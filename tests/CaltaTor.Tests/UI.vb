@@ -37,7 +37,16 @@ Public Module UI
                              finished.Set()
                          End Try
                      End Sub)
-            If Not finished.Wait(TimeSpan.FromSeconds(90)) Then Throw New TimeoutException("The forms' thread did not finish: " & String.Join(" | ", Seen))
+            If Not finished.Wait(TimeSpan.FromSeconds(90)) Then
+                ' Closes the dialogs left open (the main window would ask to exit), so the forms'
+                ' thread is free for the next test.
+                Dim shown = String.Join(" | ", Seen)
+                For Each f As Form In Application.OpenForms.Cast(Of Form)().Reverse().Where(Function(w) Not TypeOf w Is Form_CaltaTor).ToList()
+                    f.BeginInvoke(New Action(AddressOf f.Close))
+                Next
+                finished.Wait(TimeSpan.FromSeconds(30))
+                Throw New TimeoutException("The forms' thread did not finish: " & shown)
+            End If
         End Using
         If failure IsNot Nothing Then Throw New Exception("On the forms' thread: " & failure.ToString(), failure)
     End Sub
