@@ -10,6 +10,8 @@ Public Module Program
     ''' <summary>A user with no settings: nothing stored, nobody logged in, no window open.</summary>
     Public Sub FreshUser()
         UI.ClearAnswers()
+        ' A checked-out file starts no editor or browser (a test may put its own opener first).
+        Sftp.Opener()
         UI.Run(Sub()
                    For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
                        f.Dispose()

@@ -125,12 +125,12 @@ Public Module Sftp
         GetType(Form_CaltaTor).GetMethod("LstFiles_KeyUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Program.MainForm, {Program.MainForm, New KeyEventArgs(keys)})
     End Sub
 
-    ''' <summary>An xdg-open first in PATH that opens nothing, so a checked-out file starts no editor.</summary>
+    ''' <summary>An xdg-open in PATH that opens nothing, so a checked-out file starts no editor.</summary>
     Public Sub Opener()
         Dim dir = Path.Combine(Path.GetTempPath(), "sftp-tests-opener")
         Directory.CreateDirectory(dir)
         File.WriteAllText(Path.Combine(dir, "xdg-open"), "#!/bin/sh" & vbLf & "exit 0" & vbLf)
         Process.Start("chmod", "+x " & Path.Combine(dir, "xdg-open")).WaitForExit()
-        If Not Environment.GetEnvironmentVariable("PATH").StartsWith(dir) Then Environment.SetEnvironmentVariable("PATH", dir & ":" & Environment.GetEnvironmentVariable("PATH"))
+        If Not Environment.GetEnvironmentVariable("PATH").Split(":"c).Contains(dir) Then Environment.SetEnvironmentVariable("PATH", dir & ":" & Environment.GetEnvironmentVariable("PATH"))
     End Sub
 End Module
