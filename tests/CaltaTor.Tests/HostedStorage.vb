@@ -123,7 +123,14 @@ Public Module HostedStorage
     ''' <summary>Waits until the check holds (the log uploads run on threads of their own).</summary>
     Public Sub WaitFor(ByVal check As Func(Of Boolean))
         Dim until = Now.AddSeconds(15)
-        Do Until check()
+        Dim holds = Function()
+                        Try
+                            Return check()
+                        Catch busy As IOException ' a log file still being written
+                            Return False
+                        End Try
+                    End Function
+        Do Until holds()
             If Now > until Then Assert.True(check(), "waited 15 s")
             Threading.Thread.Sleep(200)
         Loop

@@ -1,4 +1,22 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+<Assembly: TestCollectionOrderer("CaltaTor.Tests.ByName", "CaltaTor.Tests")>
+<Assembly: TestCaseOrderer("CaltaTor.Tests.ByName", "CaltaTor.Tests")>
+
+''' <summary>
+''' Runs the test classes, and the tests of each, in the order of their names: xunit's own order
+''' follows hashes of the assembly's path, so a run elsewhere would take another order.
+''' </summary>
+Public Class ByName
+    Implements ITestCollectionOrderer, Sdk.ITestCaseOrderer
+
+    Public Function OrderTestCollections(collections As IEnumerable(Of Abstractions.ITestCollection)) As IEnumerable(Of Abstractions.ITestCollection) Implements ITestCollectionOrderer.OrderTestCollections
+        Return collections.OrderBy(Function(c) c.DisplayName, StringComparer.Ordinal)
+    End Function
+
+    Public Function OrderTestCases(Of TTestCase As Abstractions.ITestCase)(testCases As IEnumerable(Of TTestCase)) As IEnumerable(Of TTestCase) Implements Sdk.ITestCaseOrderer.OrderTestCases
+        Return testCases.OrderBy(Function(c) c.DisplayName, StringComparer.Ordinal)
+    End Function
+End Class
 
 ''' <summary>The start of the program as a new user meets it.</summary>
 Public Class StartTests

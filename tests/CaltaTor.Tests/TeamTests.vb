@@ -198,7 +198,14 @@ Public Class TeamTests
         UI.Run(Sub() LogFileAddEntry_main("Team audit probe", 1, "plan.pdf", index))
         ' The copies to the storage places are written by threads.
         Dim until = Now.AddSeconds(10)
-        Do Until logs.All(Function(d) Directory.Exists(d) AndAlso Directory.GetFiles(d).Any(Function(f) File.ReadAllText(f).Contains("Team audit probe"))) OrElse Now > until
+        Dim written = Function(f As String)
+                          Try
+                              Return File.ReadAllText(f).Contains("Team audit probe")
+                          Catch busy As IOException ' still being written
+                              Return False
+                          End Try
+                      End Function
+        Do Until logs.All(Function(d) Directory.Exists(d) AndAlso Directory.GetFiles(d).Any(written)) OrElse Now > until
             Threading.Thread.Sleep(100)
         Loop
         Assert.Equal({"anna|Admin|Active"}, RefreshedUsers())
