@@ -45,6 +45,13 @@ Public Class SftpTests
         Assert.True(Sftp.Client(1).IsConnected)
         Assert.False(Sftp.Client(2).IsConnected)
         Assert.True(Sftp.Client(3).IsConnected)
+        ' The drive statistics show storage 2 offline: the global warning is on.
+        Dim warning = Function()
+                          Dim shown As Boolean
+                          UI.Run(Sub() shown = Program.MainForm.DriveStatusGlobalWarning_PictureBox.Visible)
+                          Return shown
+                      End Function
+        Assert.True(warning())
         ' Back up: Reconnect logs in to all three again.
         Workspace.WS_sftp_Port2(index) = Sftp.Port
         Sftp.ClickReconnect()
@@ -52,6 +59,7 @@ Public Class SftpTests
         For n = 1 To 3
             Assert.True(Sftp.Client(n).IsConnected)
         Next
+        Assert.False(warning())
     End Sub
 
     <Fact>
