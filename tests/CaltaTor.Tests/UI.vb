@@ -140,17 +140,6 @@ Public Module UI
             Thread.Sleep(20)
         Loop
     End Sub
-
-    ''' <summary>Answers Mono's folder dialog: the folder as its choice, then OK.</summary>
-    Public Sub AnswerFolderDialog(ByVal path As String)
-        UI.Answer(Function(f) UI.AllControls(f).Any(Function(c) c.GetType().Name = "FolderBrowserTreeView"),
-                  Sub(f)
-                      Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-                      Dim dialog = f.GetType().GetField("owner", flags).GetValue(f)
-                      GetType(FolderBrowserDialog).GetField("selectedPath", flags).SetValue(dialog, path)
-                      UI.Click(f, "OK")
-                  End Sub)
-    End Sub
 End Module
 
 ''' <summary>Answers Mono's open and save file dialogs with a path.</summary>
