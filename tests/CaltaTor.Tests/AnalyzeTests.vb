@@ -11,33 +11,9 @@ Public Class AnalyzeTests
         Code_Base.PathCacheEmpty()
     End Sub
 
-    ''' <summary>Creates and mounts a local workspace from the first-run dialog (as LocalWorkspaceTests does) and adds the files through the drop path.</summary>
+    ''' <summary>Creates and mounts a local workspace (FileTests.Mounted) and adds the files through the drop path.</summary>
     Private Shared Function MountedWorkspace(ParamArray names As String()) As String
-        Program.FreshUser()
-        Dim root = Path.Combine(Path.GetTempPath(), "ct-" & Guid.NewGuid().ToString("N").Substring(0, 6))
-        Directory.CreateDirectory(root)
-        UI.Answer(Function(f) TypeOf f Is Form_Password_CPW, Sub(f) Program.FillCPW(f, "anna", "Secret-1", "Secret-1"))
-        UI.AnswerBox("CaltaTor®'s 'zero-knowledge-policy' ", "Yes")
-        UI.Answer(Function(f) TypeOf f Is Form_License, Sub(f) UI.Click(f, CType(f, Form_License).ContinueButton.Text))
-        UI.Answer(Function(f) TypeOf f Is Form_Password_DPW, Sub(f)
-                                                                 Dim d = CType(f, Form_Password_DPW)
-                                                                 d.TextBox_workspacename.Text = "Private"
-                                                                 d.TextBox_Password.Text = "Wsp-pass1"
-                                                                 d.TextBox_Password2.Text = "Wsp-pass1"
-                                                                 FileDialogs.AnswerFolderDialog(root)
-                                                                 d.SelectDrive_Button.PerformClick()
-                                                                 d.Login_OK.PerformClick()
-                                                             End Sub)
-        FileDialogs.AnswerFileDialog("CaltaTor - Save the Workspace File", Path.Combine(root, "Private.CaltaTor"))
-        Try
-            UI.Run(Sub()
-                       Program.MainForm.Show()
-                       UI.Pump(500)
-                   End Sub)
-        Finally
-            UI.ClearAnswers()
-        End Try
-        Assert.True(Workspace.Workspace_Current_Index > 0)
+        Dim root = FileTests.Mounted()
         Dim sources = Path.Combine(root, "sources")
         Directory.CreateDirectory(sources)
         Dim files = names.Select(Function(n) Path.Combine(sources, n)).ToArray()
