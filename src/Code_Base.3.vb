@@ -219,9 +219,8 @@ Partial Module Code_Base
                 'Open Document
                 Try
                     ' Process.Start with a file path opens it in the application associated with
-                    ' its extension (Mono on Linux only executes it, so there xdg-open opens it).
-                    ' If that throws, the lock is removed again.
-                    If Environment.OSVersion.Platform = PlatformID.Unix Then System.Diagnostics.Process.Start("xdg-open", """" & _actionResult & """") Else System.Diagnostics.Process.Start(_actionResult)
+                    ' its extension. If that throws, the lock is removed again.
+                    OpenWithSystem(_actionResult)
                     'ok
                     Form_CaltaTor.ListView_CheckOutDocuments.Items.Add(Filename_CheckOut.ToString)
                     Checkout_Sucessful = True
@@ -259,6 +258,18 @@ Partial Module Code_Base
         Return True
 
     End Function
+
+    ''' <summary>
+    ''' Opens a file or an address with the system's opener. Under Mono on Linux Process.Start only
+    ''' executes a file and passes no address on, so there xdg-open is started by name.
+    ''' </summary>
+    Public Sub OpenWithSystem(ByVal PathOrAddress As String)
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            System.Diagnostics.Process.Start("xdg-open", """" & PathOrAddress & """")
+        Else
+            System.Diagnostics.Process.Start(PathOrAddress)
+        End If
+    End Sub
 
     ''' <summary>
     ''' Writes ThisComputerMACCPU into a hidden lock file. Any old lock file at that path is deleted

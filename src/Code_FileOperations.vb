@@ -2759,9 +2759,6 @@ ExitCreateMetadata:
 
                             fileIcon = Icon.FromHandle(shellFileInfo.hIcon)
                             fileBitmap = fileIcon.ToBitmap
-                            ' The icon handle from SHGetFileInfo must be released; ToBitmap has already
-                            ' copied the image.
-                            DestroyIcon(shellFileInfo.hIcon)
                             If fileIcon.Size.IsEmpty Then
                                 info = 0
                             End If

@@ -316,24 +316,12 @@ Partial Public Class Form_CaltaTor
             Logout()
         End If
         If SuperTabControl1.SelectedTabIndex = 5 Then
-            OpenAddress("http://www.vendor.example")
+            OpenWithSystem("http://www.vendor.example")
             ' After the site is opened, the previously active tab is restored. MainTabLastHitIndex
             ' only holds the index that is in place when the handler finishes.
             SuperTabControl1.SelectedTabIndex = MainTabLastHitIndex
         End If
         MainTabLastHitIndex = SuperTabControl1.SelectedTabIndex
-    End Sub
-
-    ''' <summary>
-    ''' Opens an address with the system's opener. Under Mono on Linux Process.Start does not pass an
-    ''' address on to xdg-open, so there xdg-open is started by name.
-    ''' </summary>
-    Private Sub OpenAddress(ByVal Address As String)
-        If Environment.OSVersion.Platform = PlatformID.Unix Then
-            System.Diagnostics.Process.Start("xdg-open", Address)
-        Else
-            System.Diagnostics.Process.Start(Address)
-        End If
     End Sub
 
     Private Sub Button_Setup_Click(sender As System.Object, e As System.EventArgs) Handles Button_Setup.Click
@@ -437,11 +425,11 @@ Partial Public Class Form_CaltaTor
     End Sub
 
     Private Sub LinkLabel1_LinkClicked(sender As System.Object, e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
-        OpenAddress("http://www.vendor.example")
+        OpenWithSystem("http://www.vendor.example")
     End Sub
 
     Private Sub CaltaTor_LinkLabel_LinkClicked(sender As System.Object, e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles CaltaTor_LinkLabel.LinkClicked
-        OpenAddress("http://www.vendor.example")
+        OpenWithSystem("http://www.vendor.example")
     End Sub
 
     Private Sub resetrestart_Click(sender As System.Object, e As System.EventArgs) Handles resetrestart.Click ' toolstrip on lower left

@@ -202,17 +202,7 @@ Public Class LocalWorkspaceTests
 
     ''' <summary>Ends the session as closing the program would, keeps the settings, starts again and logs in.</summary>
     Private Shared Sub Restart()
-        UI.Run(Sub()
-                   For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                       f.Dispose()
-                   Next
-                   GlobalVariables.CPW_AllowAccess_Status = GlobalVariables.CPW_AllowAccess_Nothing
-                   Workspace.Workspace_Current_Index = 0
-                   For Each slots In GetType(Workspace).GetFields().Where(Function(field) field.FieldType.IsArray)
-                       Dim values = CType(slots.GetValue(Nothing), Array)
-                       If values IsNot Nothing Then Array.Clear(values, 0, values.Length)
-                   Next
-               End Sub)
+        Program.EndSession()
         UI.Answer(Function(f) TypeOf f Is Form_Password_CPW, Sub(f) Program.FillCPW(f, "anna", "Secret-1", "Secret-1"))
         Program.StartAndLogIn()
     End Sub

@@ -104,31 +104,20 @@ Public Class LogInTests
     <Fact>
     Public Sub HelpAndUpgradeLinksOpenTheVendorsAddress()
         FirstStart("anna", "Secret#1")
-        Dim bin As String = Path.Combine(Path.GetTempPath(), "caltator-opener-" & Guid.NewGuid().ToString("N"))
-        Dim opened As String = Path.Combine(bin, "opened")
-        Directory.CreateDirectory(bin)
-        File.WriteAllText(Path.Combine(bin, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$@"" >> " & opened & vbLf)
-        Process.Start("chmod", "+x " & Path.Combine(bin, "xdg-open")).WaitForExit()
-        Dim path0 As String = Environment.GetEnvironmentVariable("PATH")
-        Environment.SetEnvironmentVariable("PATH", bin & ":" & path0)
-        Try
-            ClickTab(5)
-            Assert.Equal(0, MainTab())
-            ClickTab(4)
-            UI.Run(Sub()
-                       For Each link In {Program.MainForm.CaltaTor_LinkLabel, Program.MainForm.LinkLabel1}
-                           GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(link, {New LinkLabelLinkClickedEventArgs(link.Links(0))})
-                       Next
-                   End Sub)
-            Dim until As Date = Now.AddSeconds(10)
-            Do Until (File.Exists(opened) AndAlso File.ReadAllLines(opened).Length >= 3) OrElse Now > until
-                Threading.Thread.Sleep(100)
-            Loop
-            Assert.Equal({"http://www.vendor.example", "http://www.vendor.example", "http://www.vendor.example"}, File.ReadAllLines(opened))
-        Finally
-            Environment.SetEnvironmentVariable("PATH", path0)
-            Directory.Delete(bin, True)
-        End Try
+        Dim opened As String = FileTests.Opener()
+        ClickTab(5)
+        Assert.Equal(0, MainTab())
+        ClickTab(4)
+        UI.Run(Sub()
+                   For Each link In {Program.MainForm.CaltaTor_LinkLabel, Program.MainForm.LinkLabel1}
+                       GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(link, {New LinkLabelLinkClickedEventArgs(link.Links(0))})
+                   Next
+               End Sub)
+        Dim until As Date = Now.AddSeconds(10)
+        Do Until (File.Exists(opened) AndAlso File.ReadAllLines(opened).Length >= 3) OrElse Now > until
+            Threading.Thread.Sleep(100)
+        Loop
+        Assert.Equal({"http://www.vendor.example", "http://www.vendor.example", "http://www.vendor.example"}, File.ReadAllLines(opened))
     End Sub
 
     <Fact>

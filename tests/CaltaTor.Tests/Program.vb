@@ -12,6 +12,19 @@ Public Module Program
         UI.ClearAnswers()
         ' A checked-out file starts no editor or browser (a test may put its own opener first).
         Sftp.Opener()
+        EndSession()
+        UI.Run(Sub()
+                   Try
+                       DefaultSettings()
+                   Catch broken As System.Configuration.ConfigurationErrorsException
+                       File.Delete(broken.Filename)
+                       DefaultSettings()
+                   End Try
+               End Sub)
+    End Sub
+
+    ''' <summary>Ends the session as closing the program would: no window open, nobody logged in, no workspace held.</summary>
+    Public Sub EndSession()
         UI.Run(Sub()
                    For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
                        f.Dispose()
@@ -22,12 +35,6 @@ Public Module Program
                        If slot.GetValue(forms) IsNot Nothing Then CType(slot.GetValue(forms), Form).Dispose()
                        slot.SetValue(forms, Nothing)
                    Next
-                   Try
-                       DefaultSettings()
-                   Catch broken As System.Configuration.ConfigurationErrorsException
-                       File.Delete(broken.Filename)
-                       DefaultSettings()
-                   End Try
                    GlobalVariables.CPW_AllowAccess_Status = GlobalVariables.CPW_AllowAccess_Nothing
                    GlobalVariables.ExitCaltaTor = False
                    Workspace.Workspace_Current_Index = 0
