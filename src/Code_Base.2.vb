@@ -286,7 +286,7 @@ Partial Module Code_Base
 
         For Each fi In version_List
             'only add the fileversions to the display which are permitted by the current licence
-            If MaxVersionHistoryCount < 0 Or i <= MaxVersionHistoryCount Then
+            If MaxVersionHistoryCount < 0 Or i < MaxVersionHistoryCount Then
                 form_filehistory.ListView_Versions.Items.Add(fi.Version & ": " & CStr(fi.CheckInDate) & " " & fi.Editor)
                 ' Shown rows are always a leading run of the sorted list, so i alternates the
                 ' colours correctly.

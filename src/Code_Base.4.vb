@@ -67,7 +67,7 @@ Partial Module Code_Base
                 If .Count > 3 Then
                     Form_CaltaTor.Cursor = Cursors.Arrow
                     If MessageBox.Show("With the free version you can upload up to 3 files at a time. Consider upgrading. " & vbCrLf & vbCrLf & "Upgrade now?", "New CaltaTor® Upgrade now' ", MessageBoxButtons.YesNo, MessageBoxIcon.Information, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Yes Then
-                        System.Diagnostics.Process.Start("www.caltator.example")
+                        OpenWithSystem("http://www.caltator.example")
                     End If
                     Return False
                 End If

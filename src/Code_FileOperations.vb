@@ -966,6 +966,7 @@ Public Module Code_FileOperations
         Select Case Status 'worst pic
             Case 0
                 SpeedStatusD = 0
+                OnlineStatus = 0
             Case 1
                 If SpeedStatusD > 1 Then
                     OnlineStatus = (Status = 1)
@@ -3697,7 +3698,7 @@ ExitCreateMetadata:
 
         Dim sum = String.Empty
         Dim subpaths(), subpath_i, subpath_iminus1 As String
-        subpaths = Split(relPath, "\")
+        subpaths = Split(relPath, IO.Path.DirectorySeparatorChar)
         subpath_iminus1 = String.Empty
 
         ' GetFolders on each level loads that level's children so the next, deeper Find can

@@ -126,10 +126,10 @@ Public Class Form_Password_DPW
     End Sub
 
     Private Sub SetupUpgradeLinkLabel2_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles SetupUpgradeLinkLabel2.LinkClicked
-        Process.Start("www.caltator.example")
+        OpenWithSystem("http://www.caltator.example")
     End Sub
 
     Private Sub LinkLabel1_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
-        Process.Start("www.caltator.example")
+        OpenWithSystem("http://www.caltator.example")
     End Sub
 End Class

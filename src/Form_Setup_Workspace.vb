@@ -142,7 +142,7 @@ Public Class Form_Setup_Workspace
     End Sub
 
     Private Sub SetupUpgradeLinkLabel2_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles SetupUpgradeLinkLabel2.LinkClicked
-        System.Diagnostics.Process.Start("www.vendor-site.example")
+        OpenWithSystem("http://www.vendor-site.example")
     End Sub
 #End Region
 

@@ -354,7 +354,7 @@ activateThisLicenseVersion:
                 If showMessages Then
                     If MessageBox.Show("This is not a valid storage license." & vbCrLf & vbCrLf & _
                                        "Go to our website and buy storage now?", "CaltaTor® Storage' ", MessageBoxButtons.YesNo, MessageBoxIcon.Information, MessageBoxDefaultButton.Button2) = DialogResult.Yes Then
-                        Process.Start("www.vendor.example")
+                        OpenWithSystem("http://www.vendor.example")
                     End If
                 End If
                 Return False
@@ -362,7 +362,7 @@ activateThisLicenseVersion:
                 If showMessages Then
                     If MessageBox.Show("The storage license is expired. There is a grace period. Backup your data or extend your license." & vbCrLf & vbCrLf & _
                                        "Contact support now?", "CaltaTor® Storage' ", MessageBoxButtons.YesNo, MessageBoxIcon.Information, MessageBoxDefaultButton.Button2) = DialogResult.Yes Then
-                        Process.Start("www.vendor.example")
+                        OpenWithSystem("http://www.vendor.example")
                     End If
                 End If
                 Return True
@@ -510,7 +510,7 @@ activateThisLicenseVersion:
                 If Not ClientVersion = "14.10.2803" Then
                     If MessageBox.Show("New Version available: " & ClientVersion & vbCr & "You are on Version: 14.10.2803" & vbCrLf & vbCrLf &
                    "Download the NEW CaltaTor Version?", "New CaltaTor® Version available' ", MessageBoxButtons.YesNo, MessageBoxIcon.Information, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Yes Then
-                        Process.Start("www.vendor.example")
+                        OpenWithSystem("http://www.vendor.example")
                     End If
                 End If
             End If
@@ -624,7 +624,7 @@ activateThisLicenseVersion:
                                        "Solutions: (1) Delete some users and ensure that no more than " & MaxNumberOfUsersAllowed & " users are admitted to a single workspace. " &
                                        "(2) Upgrade to a different version." & vbCrLf & vbCrLf &
                                        "Upgrade now?", "New CaltaTor® upgrade now' ", MessageBoxButtons.YesNo, MessageBoxIcon.Information, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Yes Then
-                            Process.Start("www.vendor.example")
+                            OpenWithSystem("http://www.vendor.example")
                         End If
                     End If
                 End If

@@ -58,6 +58,15 @@ Public Class FileTests
         Return opened
     End Function
 
+    ''' <summary>What the opener was given, once it holds that many lines or after 10 s.</summary>
+    Friend Shared Function Opened(log As String, count As Integer) As String()
+        Dim until As Date = Now.AddSeconds(10)
+        Do Until (File.Exists(log) AndAlso File.ReadAllLines(log).Length >= count) OrElse Now > until
+            Threading.Thread.Sleep(100)
+        Loop
+        Return If(File.Exists(log), File.ReadAllLines(log), New String() {})
+    End Function
+
     ''' <summary>Plain files with the given names and texts in a new folder outside the workspace.</summary>
     Friend Shared Function Sources(root As String, ParamArray nameText() As String) As String()
         Dim dir = Path.Combine(root, "source " & Guid.NewGuid().ToString("N").Substring(0, 4))
@@ -254,14 +263,18 @@ Public Class FileTests
     Public Sub HistoryListsVersionsAndRestoresOne()
         MountedWithFiles("story board.txt", "draft one", "cast list.txt", "cast")
         Opener()
+        ' Check-in times are kept to the second: one version a second.
+        Threading.Thread.Sleep(1100)
         NewVersion("story board.txt", "draft two")
+        Threading.Thread.Sleep(1100)
+        NewVersion("story board.txt", "draft three")
         Dim rows As List(Of String) = Nothing
         UI.Answer(Function(f) TypeOf f Is Form_FileHistory, Sub(f)
                                                                  Dim h = CType(f, Form_FileHistory)
                                                                  rows = h.ListView_Versions.Items.Cast(Of ListViewItem)().Select(Function(i) String.Join("|", i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(x) x.Text))).ToList()
-                                                                 Dim oldest = h.ListView_Versions.Items.Cast(Of ListViewItem)().First(Function(i) i.Text.StartsWith("1"))
-                                                                 oldest.Selected = True
-                                                                 oldest.Focused = True
+                                                                 Dim older = h.ListView_Versions.Items.Cast(Of ListViewItem)().First(Function(i) i.Text.StartsWith("2"))
+                                                                 older.Selected = True
+                                                                 older.Focused = True
                                                                  h.Restore_Version_ToolStripMenuItem.PerformClick()
                                                              End Sub)
         Dim version As String = Nothing
@@ -270,15 +283,15 @@ Public Class FileTests
                    Program.MainForm.FileHistory_ToolStripMenuItem.PerformClick()
                    version = Details("story board.txt")
                End Sub)
-        Assert.Equal(2, rows.Count)
-        Assert.Equal({"1:", "2:"}, rows.Select(Function(r) r.Substring(0, 2)).OrderBy(Function(r) r).ToArray())
-        Assert.Equal("3", version)
+        ' The free version shows the newest two.
+        Assert.Equal({"2:", "3:"}, rows.Select(Function(r) r.Substring(0, 2)).OrderBy(Function(r) r).ToArray())
+        Assert.Equal("4", version)
         Dim working = Path.Combine(GlobalVariables.CaltaTorLocalTempWorkingDirectory, "story board.txt")
         UI.Run(Sub()
                    SelectFiles("story board.txt")
                    Key("LstFiles_KeyUp", Keys.Control Or Keys.O)
                End Sub)
-        Assert.Equal("draft one", File.ReadAllText(working))
+        Assert.Equal("draft two", File.ReadAllText(working))
     End Sub
 
     ''' <summary>Answers Visual Basic's InputBox with that title by the text and OK.</summary>
@@ -514,7 +527,7 @@ Public Class FileTests
     Public Sub SearchListsMatchesAndDoubleClickSelectsOne()
         Dim root = Mounted()
         Dim files = Sources(root, "report one.txt", "1", "summary.txt", "s")
-        Dim folder = SourceFolder(root, "Docs Folder", "report three.txt", "notes.txt")
+        Dim folder = SourceFolder(root, "Docs Folder", Path.Combine("Sub", "report three.txt"), "notes.txt")
         Dim found As List(Of String) = Nothing, oneLetter As List(Of String) = Nothing
         Dim selectedFolder As String = Nothing, selectedFiles As List(Of String) = Nothing
         UI.Run(Sub()
@@ -537,8 +550,8 @@ Public Class FileTests
                    Program.MainForm.TabControl_Files.SelectedTab = Program.MainForm.TabPageAllFiles
                End Sub)
         Assert.Empty(oneLetter)
-        Assert.Equal({Path.Combine("Docs Folder", "report three.txt"), "report one.txt"}, found.OrderBy(Function(n) n).ToArray())
-        Assert.Equal("Docs Folder", selectedFolder)
+        Assert.Equal({Path.Combine("Docs Folder", "Sub", "report three.txt"), "report one.txt"}, found.OrderBy(Function(n) n).ToArray())
+        Assert.Equal("Sub", selectedFolder)
         Assert.Equal({"report three.txt"}, selectedFiles)
     End Sub
 

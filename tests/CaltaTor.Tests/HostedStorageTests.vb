@@ -27,10 +27,14 @@ Public Class HostedStorageTests
     Public Sub StorageLicenceIsRefusedAtSetUp()
         Dim folder As String = Nothing
         HostedStorage.Begin(folder)
-        ' The set-up dialog with CaltaTor storage chosen refuses the licence and stays open.
+        Dim opened = FileTests.Opener()
+        ' The set-up dialog with CaltaTor storage chosen refuses the licence and stays open; its
+        ' Help and Buy links open the vendor's page.
         UI.Answer(Function(f) TypeOf f Is Form_Password_DPW,
                   Sub(f)
                       Dim d = CType(f, Form_Password_DPW)
+                      UI.ClickLink(d.LinkLabel1)
+                      UI.ClickLink(d.SetupUpgradeLinkLabel2)
                       d.TextBox_workspacename.Text = "Hosted"
                       d.TextBox_Password.Text = "Disk#Pass1"
                       d.TextBox_Password2.Text = "Disk#Pass1"
@@ -44,8 +48,8 @@ Public Class HostedStorageTests
         Assert.Equal({"Please enter a valid CaltaTor storage license."}, HostedStorage.BoxTexts)
 
         ' The storage check the set-up's Save runs asks the server only for a licence that decodes;
-        ' this one is refused with the code's message and leaves no coordinates.
-        HostedStorage.AnswerBoxNoting("CaltaTor® Storage' ", "No")
+        ' this one is refused with the code's message and leaves no coordinates. Yes opens the shop.
+        HostedStorage.AnswerBoxNoting("CaltaTor® Storage' ", "Yes")
         Dim created As Boolean = True
         UI.Run(Sub()
                    HostedStorage.AcceptedStorageAnswer()
@@ -55,6 +59,7 @@ Public Class HostedStorageTests
         Assert.StartsWith("This is not a valid storage license.", HostedStorage.BoxTexts(1))
         Assert.Equal({"", "", ""}, {GlobalVariables.CaltaTorStorage_Server_IP(1), GlobalVariables.CaltaTorStorage_Server_Login(2), GlobalVariables.CaltaTorStorage_Server_Password(3)})
         Assert.Equal(0, Workspace.Workspace_Current_Index)
+        Assert.Equal({"http://www.caltator.example", "http://www.caltator.example", "http://www.vendor.example"}, FileTests.Opened(opened, 3))
     End Sub
 
     <Fact>

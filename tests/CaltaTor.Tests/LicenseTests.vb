@@ -32,6 +32,7 @@ Public Class LicenseTests
                                                         End Sub)
         LogInAnna()
         Program.StartAndLogIn()
+        Dim opened = FileTests.Opener()
 
         Assert.True(licenceDialogShown)
         Assert.Equal(CaltaTor_Version.Free_for_personal_use, LicenseIdentification.WhoAmI)
@@ -42,7 +43,9 @@ Public Class LicenseTests
                    Assert.False(MainForm.SuperTabControl3.Tabs(4).Enabled, "Audit tab off")
                    Assert.False(CaltaTor.My.MyProject.Forms.Form_Setup_Workspace.TeamFunctions_GroupBox.Enabled, "single-user workspaces only")
                    Assert.False(CaltaTor.My.MyProject.Forms.Form_Setup_Workspace.expertTabControl.TabPages(1).Enabled, "no expert storage set-up")
+                   UI.ClickLink(CaltaTor.My.MyProject.Forms.Form_Setup_Workspace.SetupUpgradeLinkLabel2)
                End Sub)
+        Assert.Equal({"http://www.vendor-site.example"}, FileTests.Opened(opened, 1))
     End Sub
 
     <Fact>

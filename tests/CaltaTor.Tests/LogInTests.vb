@@ -109,15 +109,10 @@ Public Class LogInTests
         Assert.Equal(0, MainTab())
         ClickTab(4)
         UI.Run(Sub()
-                   For Each link In {Program.MainForm.CaltaTor_LinkLabel, Program.MainForm.LinkLabel1}
-                       GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(link, {New LinkLabelLinkClickedEventArgs(link.Links(0))})
-                   Next
+                   UI.ClickLink(Program.MainForm.CaltaTor_LinkLabel)
+                   UI.ClickLink(Program.MainForm.LinkLabel1)
                End Sub)
-        Dim until As Date = Now.AddSeconds(10)
-        Do Until (File.Exists(opened) AndAlso File.ReadAllLines(opened).Length >= 3) OrElse Now > until
-            Threading.Thread.Sleep(100)
-        Loop
-        Assert.Equal({"http://www.vendor.example", "http://www.vendor.example", "http://www.vendor.example"}, File.ReadAllLines(opened))
+        Assert.Equal({"http://www.vendor.example", "http://www.vendor.example", "http://www.vendor.example"}, FileTests.Opened(opened, 3))
     End Sub
 
     <Fact>

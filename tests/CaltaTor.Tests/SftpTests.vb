@@ -52,8 +52,15 @@ Public Class SftpTests
                           Return shown
                       End Function
         Assert.True(warning())
-        ' Back up: Reconnect logs in to all three again.
+        ' Server 3 down instead turns the warning on as well.
         Workspace.WS_sftp_Port2(index) = Sftp.Port
+        Workspace.WS_sftp_Port3(index) = "1"
+        UI.AnswerBox("CaltaTor - SFTP Login", "OK")
+        Sftp.ClickReconnect()
+        Assert.Contains(UI.Seen, Function(s) s.Contains("Login failed at SFTP Server 3"))
+        Assert.True(warning())
+        ' Back up: Reconnect logs in to all three again.
+        Workspace.WS_sftp_Port3(index) = Sftp.Port
         Sftp.ClickReconnect()
         UI.ClearAnswers()
         For n = 1 To 3
@@ -139,7 +146,7 @@ Public Class SftpTests
         UI.ClearAnswers()
         Assert.Empty(shown)
         For n = 1 To 3
-            Assert.Empty(Directory.GetFiles(Sftp.OnServer(n, root), "*.CaltaTorx[MC]?"))
+            Assert.Empty(Directory.GetFiles(Sftp.OnServer(n, root)).Where(Function(f) f Like "*.CaltaTorx[MC]?"))
         Next
     End Sub
 
@@ -215,7 +222,7 @@ Public Class SftpTests
         Next
         ' Sync uploads them; a part that appears on a server later comes down with the next sync.
         Sync()
-        Dim names = Function(folder As String) String.Join(",", Directory.GetFiles(folder, "*.CaltaTorx[MC]?").Select(AddressOf Path.GetFileName).OrderBy(Function(f) f))
+        Dim names = Function(folder As String) String.Join(",", Directory.GetFiles(folder).Where(Function(f) f Like "*.CaltaTorx[MC]?").Select(AddressOf Path.GetFileName).OrderBy(Function(f) f))
         For n = 1 To 3
             Assert.Equal(names(local(n)), names(Sftp.OnServer(n, root)))
         Next

@@ -76,13 +76,15 @@ Public Class ShareDownloadLinkTests
         StartWithSelectedFiles(4)
         LicenseIdentification.WhoAmI = CaltaTor_Version.Free_for_personal_use
         Dim before = UploadFolders()
+        Dim opened = FileTests.Opener()
         AnswerUploadDialog("Four files")
-        UI.AnswerBox("New CaltaTor® Upgrade now' ", "No")
+        UI.AnswerBox("New CaltaTor® Upgrade now' ", "Yes")
 
         ShareSelected()
 
         Assert.Equal(0, UI.Pending())
         Assert.Equal(before, UploadFolders())
+        Assert.Equal({"http://www.caltator.example"}, FileTests.Opened(opened, 1))
     End Sub
 
     <Fact>
