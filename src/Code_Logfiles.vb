@@ -338,11 +338,11 @@ Module Code_Logfiles
                     TargetPathLogfilesFile = Path.Combine(TargetPathLogfilesDirectory, TargetPathLogfilesFilename)
 
                     If Directory.Exists(TargetPathLogfilesDirectory) = False Then Directory.CreateDirectory(TargetPathLogfilesDirectory)
-                    ' The target is replaced as a whole by the latest snapshot, because File.Copy
-                    ' does not overwrite.
+                    ' The target is replaced as a whole by the latest snapshot. The snapshot is read
+                    ' in one go: if the next entry cuts or deletes it meanwhile, the read throws.
                     If File.Exists(TargetPathLogfilesFile) = True Then File.Delete(TargetPathLogfilesFile)
 
-                    File.Copy(_TargetPathFile, TargetPathLogfilesFile)
+                    File.WriteAllBytes(TargetPathLogfilesFile, File.ReadAllBytes(_TargetPathFile))
 
 
                 Catch ex As Exception
