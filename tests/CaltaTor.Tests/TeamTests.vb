@@ -197,17 +197,7 @@ Public Class TeamTests
         Dim logs = {Workspace.WS_CaltaTor_FragmentDirectory1(index), Workspace.WS_CaltaTor_FragmentDirectory2(index), Workspace.WS_CaltaTor_FragmentDirectory3(index)}.Select(Function(d) Path.Combine(d, ".CaltaTor.Logfiles")).ToList()
         UI.Run(Sub() LogFileAddEntry_main("Team audit probe", 1, "plan.pdf", index))
         ' The copies to the storage places are written by threads.
-        Dim until = Now.AddSeconds(10)
-        Dim written = Function(f As String)
-                          Try
-                              Return File.ReadAllText(f).Contains("Team audit probe")
-                          Catch busy As IOException ' still being written
-                              Return False
-                          End Try
-                      End Function
-        Do Until logs.All(Function(d) Directory.Exists(d) AndAlso Directory.GetFiles(d).Any(written)) OrElse Now > until
-            Threading.Thread.Sleep(100)
-        Loop
+        HostedStorage.WaitFor(Function() logs.All(Function(d) Directory.Exists(d) AndAlso Directory.GetFiles(d).Any(Function(f) File.ReadAllText(f).Contains("Team audit probe"))))
         Assert.Equal({"anna|Admin|Active"}, RefreshedUsers())
         Dim exported As String = Nothing
         UI.Answer(Function(f) UI.MessageText(f) = "Report pasted to Clipboard", Sub(f) UI.Click(f, "OK"))
