@@ -299,7 +299,14 @@ Partial Module Code_Base
         LVItem = New ListViewItem(arr)
 
         Try
-            Form_CaltaTor.ListView_SystemAuditTrail.Items.Add(LVItem)
+            ' Default forms are per thread: from another thread (calling home) the entry goes to the
+            ' shown main form, on that form's thread, and that thread makes no hidden main form.
+            If TypeOf Threading.SynchronizationContext.Current Is WindowsFormsSynchronizationContext Then
+                Form_CaltaTor.ListView_SystemAuditTrail.Items.Add(LVItem)
+            Else
+                Dim Shown As Form_CaltaTor = Application.OpenForms.OfType(Of Form_CaltaTor)().FirstOrDefault()
+                If Shown IsNot Nothing Then Shown.BeginInvoke(New Action(Sub() Shown.ListView_SystemAuditTrail.Items.Add(LVItem)))
+            End If
         Catch ex As Exception
         End Try
         GlobalVariables.AllowLogFileWrite = True

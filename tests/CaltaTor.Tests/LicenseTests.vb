@@ -109,6 +109,26 @@ Public Class LicenseTests
     End Sub
 
     <Fact>
+    Public Sub CallingHomesLogEntryReachesTheShownSystemAuditTrail()
+        Dim failures As Func(Of Integer) = Function() MainForm.ListView_SystemAuditTrail.Items.Cast(Of ListViewItem)().Count(Function(i) i.SubItems(2).Text = "DecryptAES failed")
+        Dim before, after As Integer
+        LicenseServerStandIn.WithoutServer(
+            Sub()
+                Program.FreshUser()
+                LogInAnna()
+                Program.StartAndLogIn()
+                UI.Run(Sub() before = failures())
+            End Sub)
+        ' With the server back, the call reads the last communication, still the plain default: it fails to decrypt and is logged.
+        Assert.True(CallHomeEnds("login"))
+        UI.Run(Sub()
+                   UI.Pump(200)
+                   after = failures()
+               End Sub)
+        Assert.Equal(before + 1, after)
+    End Sub
+
+    <Fact>
     Public Sub SettingsStayReadableWhileCallingHomeStoresTheReplies()
         LicenseServerStandIn.EnsureRunning()
         Program.FreshUser()

@@ -1,9 +1,12 @@
 ''' <summary>Starts the program's own main form and walks it through the steps a user takes.</summary>
 Public Module Program
 
+    ''' <summary>The forms' thread's main form (default forms are per thread: any other thread would get a hidden one).</summary>
     Public ReadOnly Property MainForm As Form_CaltaTor
         Get
-            Return CaltaTor.My.MyProject.Forms.Form_CaltaTor
+            Dim main As Form_CaltaTor = Nothing
+            UI.Run(Sub() main = CaltaTor.My.MyProject.Forms.Form_CaltaTor)
+            Return main
         End Get
     End Property
 

@@ -181,11 +181,11 @@ Public Class TeamTests
         Mounts(root, "bert")
         Assert.True(UserIdentityRecord.LocalUser.UIR_Activated)
         Assert.Equal("110100", UserIdentityRecord.LocalUser.UIR_UserRights)
-        ' The key exchange gave bert the workspace's file key.
-        Assert.Equal(workspacePassword, Code_UserHandling.GetPassword(CaltaTor_FileType.File_ContentData, String.Empty))
         UI.Run(Sub()
                    Assert.False(Program.MainForm.Panel_UserActivated.Visible, "no waiting picture")
                    Assert.True(Program.MainForm.TabControl_Files.Enabled, "files open")
+                   ' The key exchange gave bert the workspace's file key.
+                   Assert.Equal(workspacePassword, Code_UserHandling.GetPassword(CaltaTor_FileType.File_ContentData, String.Empty))
                End Sub)
     End Sub
 

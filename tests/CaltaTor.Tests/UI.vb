@@ -14,6 +14,10 @@ Public Module UI
 
     ''' <summary>Runs the action on the forms' thread and waits for it.</summary>
     Public Sub Run(ByVal action As Action)
+        If Thread.CurrentThread Is UiThread Then
+            action()
+            Return
+        End If
         If UiThread Is Nothing Then
             UiThread = New Thread(Sub()
                                       Poll = New System.Windows.Forms.Timer With {.Interval = 100}
