@@ -58,13 +58,10 @@ Public Class FileTests
         Return opened
     End Function
 
-    ''' <summary>What the opener was given, once it holds that many lines or after 10 s.</summary>
+    ''' <summary>What the opener was given, once it holds that many lines.</summary>
     Friend Shared Function Opened(log As String, count As Integer) As String()
-        Dim until As Date = Now.AddSeconds(10)
-        Do Until (File.Exists(log) AndAlso File.ReadAllLines(log).Length >= count) OrElse Now > until
-            Threading.Thread.Sleep(100)
-        Loop
-        Return If(File.Exists(log), File.ReadAllLines(log), New String() {})
+        HostedStorage.WaitFor(Function() File.Exists(log) AndAlso File.ReadAllLines(log).Length >= count)
+        Return File.ReadAllLines(log)
     End Function
 
     ''' <summary>Plain files with the given names and texts in a new folder outside the workspace.</summary>
