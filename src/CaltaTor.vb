@@ -68,6 +68,7 @@ Partial Module Code_Base
         Else
             GetFolderBox = String.Empty
         End If
+        BrowserDialog.Dispose()
 
     End Function
 
@@ -84,7 +85,7 @@ Partial Module Code_Base
         Dim chars() = "abcdefghijklmnopqrstuvwxyzABCDEFGHIJKLOMNOPQRSTUVWXYZ0123456789".ToCharArray()
         Dim sbuilder As String = String.Empty
         For i = 0 To len - 1
-            sbuilder &= chars(random.Next(chars.Length - 1))
+            sbuilder &= chars(random.Next(chars.Length))
         Next
 
         Return IIf(upper, sbuilder.ToUpper, sbuilder)
@@ -269,7 +270,7 @@ Partial Module Code_Base
         If Trim(RelativePathFile) = String.Empty Then Return False
 
         If Form_CaltaTor.ListView_CheckOutDocuments.Items.Count > 0 Then  'threading related issue
-            LVItem = Form_CaltaTor.ListView_CheckOutDocuments.FindItemWithText(RelativePathFile, True, 0, True)
+            LVItem = Form_CaltaTor.ListView_CheckOutDocuments.FindItemWithText(RelativePathFile, True, 0, False)
         End If
 
         If LVItem Is Nothing = False Then
@@ -331,6 +332,7 @@ Partial Module Code_Base
             If Not regKey Is Nothing Then
 
                 Dim extFile As String = regKey.GetValue("").ToString
+                regKey.Close()
 
                 If extFile <> "" Then
 
@@ -350,6 +352,8 @@ Partial Module Code_Base
 
             app = ""
 
+        Finally
+            If regKey IsNot Nothing AndAlso regKey IsNot Microsoft.Win32.Registry.ClassesRoot Then regKey.Close()
         End Try
 
         Return app
@@ -392,6 +396,9 @@ Partial Module Code_Base
             End If
         Catch
             GetAssociatedProgram = ""
+        Finally
+            If startInfo IsNot Nothing AndAlso startInfo IsNot Microsoft.Win32.Registry.ClassesRoot Then startInfo.Close()
+            If openCommand IsNot Nothing AndAlso openCommand IsNot Microsoft.Win32.Registry.ClassesRoot Then openCommand.Close()
         End Try
     End Function
 
