@@ -557,6 +557,10 @@ Partial Module Code_Base
 
         '(I) Copy file to temp dir
         updateLocalCopy = CheckOutDocument(relDocumentWithPath, False, String.Empty, False, CheckoutVersion)
+        If Not updateLocalCopy Then
+            AuditTrailAddEvent("File drop to desktop", "Failed", relDocumentWithPath)
+            Exit Sub
+        End If
 
         ' The desktop file takes the document's bare name, without its relative directory.
         FilenameDesktop = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.DesktopDirectory), Filename)
