@@ -149,12 +149,18 @@ Partial Module Code_Base
 
             'Main function with low-level checkout what includes decompression, joining and decryption
             Dim TargetPath_Input_AbsoluteCombine As String = Path.Combine(targetPath_Directory, _contentFilename)
-            ' No lock, no random name, no cache. An empty result skips the rename below; with
-            ' OpenTheDocument set, the existence check in step 8 then fails.
+            ' No lock, no random name, no cache. An empty result skips the rename below. Without
+            ' OpenTheDocument the checkout then returns False; with it, the existence check in
+            ' step 8 fails.
             _actionResult = CheckOutDocumentLowLevel(TargetPath_Input_AbsoluteCombine, False, False, CaltaTor_FileType.File_ContentData, False)
 
             If _actionResult = String.Empty Then
-
+                If Not OpenTheDocument Then
+                    CheckOutFlagFile_Remove(Path.Combine(CaltaTorLocalTempWorkingDirectory, TargetPath_Input_Relative), True)
+                    AuditTrailAddEvent("File check-out", "FAILED", Filename_CheckOut)
+                    LogFileAddEntry_main("File check-out: FAILED ", 1, TargetPath_Input_Relative, CInt(Workspace_Current_Index))
+                    Return False
+                End If
             Else
 
                 'rename decrypted content to its original path / name (which is stored in the meta data filename) - so we remove the GUI in the filename
@@ -445,9 +451,9 @@ Partial Module Code_Base
             FAC.FileAccessController_DirectoryCreate(Path.GetDirectoryName(TargetTemporary_Snippet1), Workspace_Current_Index)
 
             Try
-                If Not FAC.FileAccessController_FileExists(TargetTemporary_Snippet1, False, Workspace_Current_Index) Then FAC.FileAccessController_FileDelete(TargetTemporary_Snippet1, Workspace_Current_Index)
-                If Not FAC.FileAccessController_FileExists(TargetTemporary_Snippet2, False, Workspace_Current_Index) Then FAC.FileAccessController_FileDelete(TargetTemporary_Snippet2, Workspace_Current_Index)
-                If Not FAC.FileAccessController_FileExists(TargetTemporary_Snippet3, False, Workspace_Current_Index) Then FAC.FileAccessController_FileDelete(TargetTemporary_Snippet3, Workspace_Current_Index)
+                If FAC.FileAccessController_FileExists(TargetTemporary_Snippet1, False, Workspace_Current_Index) Then FAC.FileAccessController_FileDelete(TargetTemporary_Snippet1, Workspace_Current_Index)
+                If FAC.FileAccessController_FileExists(TargetTemporary_Snippet2, False, Workspace_Current_Index) Then FAC.FileAccessController_FileDelete(TargetTemporary_Snippet2, Workspace_Current_Index)
+                If FAC.FileAccessController_FileExists(TargetTemporary_Snippet3, False, Workspace_Current_Index) Then FAC.FileAccessController_FileDelete(TargetTemporary_Snippet3, Workspace_Current_Index)
 
                 ' The parts are copied from the storage drives into temp, so decryption and
                 ' deletion only ever touch the copies.
