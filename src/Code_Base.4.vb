@@ -92,6 +92,10 @@ Partial Module Code_Base
                 If strFilename <> "" Then
                     ' One checked-out file stops the whole offload before the upload starts.
                     If StatusFileCheckedOut(strFile) <> String.Empty Then
+                        For Each CheckoutFile In CheckoutFiles
+                            CheckOut_Cancel(False, False, Path.GetFileName(CheckoutFile), Path.GetDirectoryName(CheckoutFile))
+                        Next CheckoutFile
+                        Form_CaltaTor.Cursor = Cursors.Arrow
                         MessageBox.Show("The Document is checked-out. Please check in first, then drop to desktop again.", "CaltaTor - Drop File to Desktop", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                         Return False
                     End If
@@ -208,7 +212,7 @@ Partial Module Code_Base
             ' >>> safety checks, single item
             With Form_CaltaTor.LstFiles.SelectedItems
                 ' The path is built from the first selected item only. It is used for the
-                ' single-item check and for logging.
+                ' single-item check.
                 Dim strFile As String = Path.Combine(strDirectoryName, .Item(0).Text)
 
                 ' A single selection tests only that document. Several selected files are refused
@@ -247,7 +251,7 @@ Partial Module Code_Base
                         RemoveFilesFromCaltaTorHelper01(strDirectoryName, strFilename, ONLYRemoveTheMetaFile)
 
                         ' log this
-                        LogFileAddEntry_main("File deleted", CaltaTorLogType.Information, strFile, CStr(Workspace_Current_Index))
+                        LogFileAddEntry_main("File deleted", CaltaTorLogType.Information, Path.Combine(strDirectoryName, strFilename), CStr(Workspace_Current_Index))
 
                     End If
 
