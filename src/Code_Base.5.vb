@@ -71,9 +71,10 @@ Partial Module Code_Base
                 relPath = CheckedOutFile
                 OwnerCheckInDocuments = GetFileName(CheckedOutFile)
 
-                ' Reset per file so a document without readable metadata shows a blank version,
-                ' owner and author rather than the previous row's values.
+                ' Reset per file so a document without readable metadata shows a blank check-in
+                ' date, version, owner and author rather than the previous row's values.
                 LastVersion = String.Empty
+                LastCheckInDate = String.Empty
                 LastOwnerCheckedOutDoc = String.Empty
                 AuthorOfDocument = String.Empty
 
@@ -281,19 +282,19 @@ Partial Module Code_Base
 
         Dim myLstItm As New ListViewItem(AuditTrailString)
 
-        ' A new row is skipped only when a row whose text in some column begins with Filename
-        ' carries the same timestamp text, so the same event logged twice with an identical
-        ' timestamp appears once.
+        ' A new row is skipped only when a row whose text in some column begins with the
+        ' workspace-qualified file name carries the same timestamp text and action, so the same
+        ' event logged twice with an identical timestamp appears once.
         Dim foundItem As ListViewItem = Nothing
         Dim ItemFound As String = CStr(False)
 
         If Form_CaltaTor.ListView_AuditTrail.Items.Count > 0 Then
             If Filename IsNot Nothing Then
-                foundItem = Form_CaltaTor.ListView_AuditTrail.FindItemWithText(Filename, True, 0, True)
+                foundItem = Form_CaltaTor.ListView_AuditTrail.FindItemWithText(AuditTrailString(4), True, 0, True)
             End If
 
             If foundItem IsNot Nothing Then
-                If foundItem.Text = AuditTrailString(0) Then
+                If foundItem.Text = AuditTrailString(0) AndAlso foundItem.SubItems(2).Text = Action Then
                     ItemFound = CStr(True)
                 End If
             End If
@@ -510,6 +511,7 @@ Partial Module Code_Base
 
                     Select Case Filename
                         Case Is <> String.Empty
+                            Filetype = GetFileType(Filename)
                             _ok = ConsistencyCheckFileLevel_Main(Filename, repair, Filetype, DeepLevel_TestMetaAndContentPart, True, maxPartitionFailureLevel_Ref, res_Repair_flag, IsMetaDataValid_After_Check, IsContentdataValid_After_Check, integrity_status_file_checksumexistence_ref, filelist_array, Xml_Workspaces, TryCache) And _ok
                     End Select
 
@@ -781,7 +783,7 @@ Partial Module Code_Base
             Dim tmpCopy As List(Of CacheConsolidatedFileListStruct)
             If relPathList.Count > MaxNumberofCacheEntries Then
                 For i = 0 To relPathList.Count - 1
-                    If relPathList.Item(i).lastUpdate < lastUpdate Then
+                    If CDate(relPathList.Item(i).lastUpdate) < CDate(lastUpdate) Then
                         lastUpdate = relPathList.Item(i).lastUpdate
                         relpathlistCopy.Add(relPathList.Item(i))
                     End If
