@@ -123,9 +123,9 @@ Partial Module Code_Base
         End Try
 
 
-        ' The second list is consulted only when the first did not qualify, so the counter never
-        ' exceeds 2.
-        If countflag = False Then
+        ' The second list is consulted while the counter is still below the threshold, so the
+        ' counter can reach 3.
+        If counter_including_first_hit < MinCountDrives Then
             Try
                 If foundLinesB(lineKey) >= MinCountDrives Then
                     countflag = True
@@ -409,7 +409,7 @@ Partial Module Code_Base
         filesasfound3 = fileListDrive3.Count
 
         'OK, now we really can sort the lines.
-        Dim returnArray = unionlist2.ToArray
+        Dim returnArray = unionlist2.Where(Function(s) Not String.IsNullOrEmpty(s)).ToArray
 
         ' Union keeps first-appearance order, so the result is sorted here.
         Array.Sort(returnArray)
@@ -447,6 +447,7 @@ Partial Module Code_Base
         Dim NewTempWorkingDirectoryName As String
         Dim xmlDoc As New XmlDocument
         Dim VersionHistoryMaxCount As Long
+        Dim DropOK As Boolean = True
         VersionHistoryList = New List(Of VersionHistory)
         Dim relativebasepath, relativechildpath As String
         Dim RefDir, ActiveDirectory, LongFilename As String
@@ -495,10 +496,11 @@ Partial Module Code_Base
             'Now we can start
             Form_CaltaTor.SuperTabControl1.Enabled = False
 
-            ' Now is converted to text in the current culture. Colons and dots are removed because
-            ' a colon is not allowed in a Windows folder name.
+            ' Now is converted to text in the current culture. Colons, slashes and dots are removed
+            ' because a colon or slash is not allowed in a Windows folder name.
             NewTempWorkingDirectoryName = Now()
             NewTempWorkingDirectoryName = Replace(NewTempWorkingDirectoryName, ":", String.Empty)
+            NewTempWorkingDirectoryName = Replace(NewTempWorkingDirectoryName, "/", String.Empty)
             NewTempWorkingDirectoryName = Replace(NewTempWorkingDirectoryName, ".", String.Empty)
 
             DesktopFullPath = System.IO.Path.Combine(DesktopFullPath, WS_Name(Workspace_Current_Index) & " " & NewTempWorkingDirectoryName)
@@ -601,7 +603,7 @@ Partial Module Code_Base
                                         ' The check-in text is converted to Date in the current
                                         ' culture. All three file times are set to it so the copy
                                         ' keeps the check-in date.
-                                        CheckinDate = datestring
+                                        CheckinDate = CurrentVersionHistory.CheckInDate
                                         FAC.FileAccessController_FileSetTimes(DesktopPath, CheckinDate, CheckinDate, CheckinDate, Workspace_Current_Index)
 
                                         'clean checkout flag file
@@ -618,6 +620,7 @@ Partial Module Code_Base
                             ' Retry does not reread the file; the loop moves on to the next one.
                             ' Only Cancel stops it.
                             If MessageBox.Show("Error reading file. Cancel Drop to Desktop?", "CaltaTor - Drop Folder to Desktop", MessageBoxButtons.RetryCancel, MessageBoxIcon.Error, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Cancel Then
+                                DropOK = False
                                 Exit For
                             End If
 
@@ -634,6 +637,7 @@ Partial Module Code_Base
 
                         If GlobalInterrupt = True Then
                             AuditTrailAddEvent("Drop Folder to Desktop Aborted", "", "")
+                            DropOK = False
                             Exit For
                         Else
 
@@ -647,6 +651,7 @@ Partial Module Code_Base
         Else ' end of  if ok continue
 
             DropToDesktop_Directory = False
+            DropOK = False
 
         End If
 
@@ -658,8 +663,8 @@ Partial Module Code_Base
         ' before the copy started.
         Form_CaltaTor.SuperTabControl1.Enabled = True
 
-        DropToDesktop_Directory = True
-        AuditTrailAddEvent("Backup finished", "OK", "")
+        DropToDesktop_Directory = DropOK
+        AuditTrailAddEvent("Backup finished", If(DropOK, "OK", "Failed"), "")
     End Function
 
 #End Region
