@@ -92,6 +92,7 @@ Partial Module Code_Base
         LogFileAddEntry_main("Backup started", 1, backup_folder, Workspace_Current_Index)
 
         If backup_folder <> String.Empty Then
+            Result = True
             ' The tabs stay disabled during the loop, since DoEvents lets the UI process input
             ' mid-backup.
             Form_CaltaTor.SuperTabControl1.Enabled = False
@@ -101,6 +102,7 @@ Partial Module Code_Base
             ts = Date.Now
             ts = Replace(ts, ":", String.Empty)
             ts = Replace(ts, ".", String.Empty)
+            ts = Replace(ts, "/", String.Empty)
             backup_folder = Path.Combine(backup_folder, WS_Name(Workspace_Current_Index) & " " & ts)
 
             AllMetaFilesListMain = ConsolidatedFileList(RuletoListFiles, True, "", False, "*", True)
@@ -223,6 +225,7 @@ Partial Module Code_Base
                             "Error reading file. Cancel Backup?",
                             "CaltaTor - Backup", MessageBoxButtons.RetryCancel, MessageBoxIcon.Error, MessageBoxDefaultButton.Button2) = _
                             Windows.Forms.DialogResult.Cancel Then
+                            Result = False
                             Exit For
                         End If
 
@@ -236,6 +239,7 @@ Partial Module Code_Base
                     Application.DoEvents()
                     If GlobalInterrupt Then
                         AuditTrailAddEvent("Backup Aborted", "", "")
+                        Result = False
                         Exit For
                     End If
                 Next
@@ -252,8 +256,9 @@ Partial Module Code_Base
         InformationPanelUpdate(String.Empty, True, False, "", "", 0, 0, 0, True, "", False, False, True)
         GlobalInterrupt = False
         Form_CaltaTor.SuperTabControl1.Enabled = True
-        Result = True
-        AuditTrailAddEvent("Backup finished", "OK", "")
+        If Result Then
+            AuditTrailAddEvent("Backup finished", "OK", "")
+        End If
 
         Return Result
 
@@ -468,7 +473,7 @@ Partial Module Code_Base
                     readsuccess = readsuccess And res_check_content_version
 
                     If PrintDetails Then
-                        ConsistencyCheck_PrintResults(readsuccess, res_Repair_flag, Check_10_File_reconstruct, relPathFile & " Version " & VersionMetadata)
+                        ConsistencyCheck_PrintResults(res_check_content_version, res_Repair_flag, Check_10_File_reconstruct, relPathFile & " Version " & VersionMetadata)
                     End If
 
                     If DeepLevel_check = ConsistencyCheckAction.MetaFileAndCurrentContentFile Then
@@ -566,6 +571,7 @@ Partial Module Code_Base
         ' later checks fail without doing any work.
         AllowConsistencyCheckFileLevel_helper = False
 
+        Try
         If TryCache Then
             'Positive performance caching, return the last result if it was checked less than 5 seconds ago
             Dim CheckCacheFileIndex As Integer
@@ -627,7 +633,7 @@ Partial Module Code_Base
                     Form_InformationPanelSmall.InfoMiniPanel("SFTP re-connect", "OK", False, False, True, True, True)
                 End If
                 resultCheckFileExistinAllSnippets = ConsistencyCheckFileLevel_ExistAllSnippets(
-                                   PathFiletoCheck, FileType, SnippetPaths, FileIsHidden, Masterdirectory, FileSize, True)
+                                   PathFiletoCheck, FileType, SnippetPaths, FileIsHidden, Masterdirectory, FileSize, False)
             End If
         End If
 
@@ -711,6 +717,9 @@ Partial Module Code_Base
         End If
 
         AllowConsistencyCheckFileLevel_helper = True
+        Finally
+            AllowConsistencyCheckFileLevel_helper = True
+        End Try
 
         Return lastresult
 
