@@ -126,7 +126,6 @@ Partial Module Code_Base
         ' Cleared first so that an early exit, such as directory creation failing, leaves the copy
         ' counted as missing.
         SnippetDisk = False
-        res_Repair_flag = False
 
         'Build up Paths
         VolumeToBeCopiedPath = IO.Path.Combine(CaltaTorPathFile_Source, relative_fn + CaltaTorExtension)
@@ -171,6 +170,7 @@ Partial Module Code_Base
         If Process.GetProcessesByName(Process.GetCurrentProcess.ProcessName).Length + Process.GetProcessesByName("mono-sgen").Count(AddressOf RunsThisProgram) > 1 Then
             MessageBox.Show("Another Instance of CaltaTor is already running. Only operate one Instance at a time.", "Multiple Instances of CaltaTor detected", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Application.Exit()
+            End
         End If
         'Set the global variable that only allows access to the password screen.
         CPW_AllowAccess_Status = CPW_AllowAccess_Nothing
@@ -449,7 +449,7 @@ Partial Module Code_Base
                         'Else, send a messagebox saying to select a different name!
                         MsgBox("'" + workspace_name + "' exists already as a Workspace Name. Choose a different Name like 'Private', 'Pictures' or 'Work Team A'.")
                     End If
-                    If ButtonPressed = WorkspaceSetupActions.TakeMeToExpertSetup Then
+                    If ButtonPressed = WorkspaceSetupActions.TakeMeToExpertSetup AndAlso ComboBoxIndex < 0 Then
                         res_workspace_SetUP = True
                     End If
 
