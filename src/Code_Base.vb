@@ -211,6 +211,8 @@ Partial Module Code_Base
 
         End If
 
+        Return True
+
     End Function
 
     ''' <summary>
@@ -876,18 +878,18 @@ Partial Module Code_Base
                     ' the redundancy check.
                     If AddFileToCaltaTor(String.Empty, CaltaTorLocalTempWorkingDirectory, CheckInFilenameRelativeAbs, False, True, True, Workspace_Current_Index) Then
                         AuditTrailAddEvent("File check-in", "OK", CheckInFilename)
+
+                        ' 2. Delete checkout-Flag
+                        CheckOutFlagFile_Remove(CheckInFilenameRelativeAbs, False)
+
+                        ' 3. delete File in temp dir after moving
+                        Form_InformationPanelSmall.InfoMiniPanel("Upload", "OK", False, False, True, True, True)
+
+                        FAC.FileAccessController_FileDelete(CheckInFilenameRelativeAbs, Workspace_Current_Index)
+                        LogFileAddEntry_main("File check-in", 1, CheckInFilenameRelative, CStr(Workspace_Current_Index))
                     Else
                         AuditTrailAddEvent("File check-in", "FAILED", CheckInFilename)
                     End If
-
-                    ' 2. Delete checkout-Flag
-                    CheckOutFlagFile_Remove(CheckInFilenameRelativeAbs, False)
-
-                    ' 3. delete File in temp dir after moving
-                    Form_InformationPanelSmall.InfoMiniPanel("Upload", "OK", False, False, True, True, True)
-
-                    FAC.FileAccessController_FileDelete(CheckInFilenameRelativeAbs, Workspace_Current_Index)
-                    LogFileAddEntry_main("File check-in", 1, CheckInFilenameRelative, CStr(Workspace_Current_Index))
                 End If
 
             Else
