@@ -10,6 +10,14 @@ Public Module Code_FileOperations_ZIPSplitMerge
 
 	Private Const AesIV As String = "!QAZ2WSX#EDC4RFV"
 
+	Private Sub CloseQuietly(ByVal item As IDisposable)
+		If item Is Nothing Then Return
+		Try
+			item.Dispose()
+		Catch
+		End Try
+	End Sub
+
 
 	Public Function FileSplitAndCompress(ByVal SourceFilePathName As String, ByVal TargetFilePathName As String, ByVal TotalNumberOfParts As Integer, ByVal ThisPart As Integer) As Boolean
 
@@ -20,8 +28,9 @@ Public Module Code_FileOperations_ZIPSplitMerge
 			Return False
 		End If
 
+		Dim target As ZipPackage = Nothing
 		Try
-			Dim target As ZipPackage = CType(Package.Open(TargetFilePathName, FileMode.Create), ZipPackage)
+			target = CType(Package.Open(TargetFilePathName, FileMode.Create), ZipPackage)
 			Dim bytes As Byte() = System.IO.File.ReadAllBytes(SourceFilePathName)
 			Dim numBytesToRead As Long
 			Dim numBytes As Long
@@ -44,6 +53,7 @@ Public Module Code_FileOperations_ZIPSplitMerge
 			End With
 			target.Close()
 		Catch ex As Exception
+			CloseQuietly(target)
 			AuditTrailAddEvent("Compressing File", "Compress Failed", SourceFilePathName)
 			Return False
 		End Try
@@ -54,15 +64,16 @@ Public Module Code_FileOperations_ZIPSplitMerge
 
 		Dim ReturnValue As Boolean = False
 
+		Dim mypackage As ZipPackage = Nothing
+		Dim targetStream As Stream = Nothing
+		Dim targetFile As FileStream = Nothing
 		Try
-			Dim mypackage As ZipPackage = CType(Package.Open(SourceFilePathName, FileMode.Open), ZipPackage)
+			mypackage = CType(Package.Open(SourceFilePathName, FileMode.Open), ZipPackage)
 
 			''--- enumerate all parts ''
 			Dim part As PackagePart
 			For Each part In mypackage.GetParts
 				Dim filename As String
-				Dim targetStream As Stream
-				Dim targetFile As FileStream
 				Dim buffer() As Byte
 				Dim count As Integer
 				filename = TargetFilePathName
@@ -84,6 +95,9 @@ Public Module Code_FileOperations_ZIPSplitMerge
 
 			mypackage.Close()
 		Catch ex As Exception
+			CloseQuietly(targetStream)
+			CloseQuietly(targetFile)
+			CloseQuietly(mypackage)
 			AuditTrailAddEvent("DeCompressing File", "DeCompress Failed", TargetFilePathName)
 			Return False
 		End Try
@@ -150,7 +164,7 @@ Public Module Code_FileOperations_ZIPSplitMerge
 			bytesScrambleIV(i - myLength) = bytesPasswordByte(i)
 		Next
 
-		Dim fsInput As FileStream
+		Dim fsInput As FileStream = Nothing
 		Dim fsOutput As FileStream
 
 		Try
@@ -159,6 +173,7 @@ Public Module Code_FileOperations_ZIPSplitMerge
 			fsOutput.SetLength(0)
 
 		Catch
+			If fsInput IsNot Nothing Then fsInput.Close()
 			Return False
 
 		End Try
@@ -269,6 +284,9 @@ Public Module Code_FileOperations_ZIPSplitMerge
 			aes.BlockSize = 128
 			aes.KeySize = 128
 			aes.IV = Encoding.UTF8.GetBytes(AesIV)
+			If (AesKey.Length < 16) Then
+				AesKey = AesKey + "0123456789abcdef"
+			End If
 			AesKey = Left(AesKey, 16)
 			aes.Key = Encoding.UTF8.GetBytes(AesKey)
 			aes.Mode = CipherMode.CBC
