@@ -483,17 +483,13 @@ Module Code_Logfiles
 
                     Case FileSystemCommandType.SFTP, FileSystemCommandType.SFTP_via_local, FileSystemCommandType.CaltaTorSQL, FileSystemCommandType.CaltaTorSQL_via_local
                         _tmp_SourcePath = SmartPathCombine(WS_CaltaTor_FragmentDirectory1(Workspace_Current_Index), _tmp_filename)
-                        ' Only the first non-empty copy is read. An empty file in directory 1 or 2
-                        ' falls through to the next copy.
+                        ' All three copies are read and joined. Entries present in more than one
+                        ' copy are dropped as duplicates below.
                         _tmp_content = FAC.FileAccessController_TextFileReader(_tmp_SourcePath, Workspace_Current_Index)
-                        If _tmp_content = String.Empty Then
-                            _tmp_SourcePath = SmartPathCombine(WS_CaltaTor_FragmentDirectory2(Workspace_Current_Index), _tmp_filename)
-                            _tmp_content = FAC.FileAccessController_TextFileReader(_tmp_SourcePath, Workspace_Current_Index)
-                            If _tmp_content = String.Empty Then
-                                _tmp_SourcePath = SmartPathCombine(WS_CaltaTor_FragmentDirectory3(Workspace_Current_Index), _tmp_filename)
-                                _tmp_content = FAC.FileAccessController_TextFileReader(_tmp_SourcePath, Workspace_Current_Index)
-                            End If
-                        End If
+                        _tmp_SourcePath = SmartPathCombine(WS_CaltaTor_FragmentDirectory2(Workspace_Current_Index), _tmp_filename)
+                        _tmp_content = _tmp_content & vbNewLine & FAC.FileAccessController_TextFileReader(_tmp_SourcePath, Workspace_Current_Index)
+                        _tmp_SourcePath = SmartPathCombine(WS_CaltaTor_FragmentDirectory3(Workspace_Current_Index), _tmp_filename)
+                        _tmp_content = _tmp_content & vbNewLine & FAC.FileAccessController_TextFileReader(_tmp_SourcePath, Workspace_Current_Index)
 
                         _tmp_content_array = Split(_tmp_content, vbNewLine)
 
@@ -550,12 +546,11 @@ Module Code_Logfiles
 
         ''Sort by timestamp
         Try
-            ' Every line that reaches this sort must be at least 19 characters long, because each
-            ' comparison takes 18 characters starting at index 1. A shorter line makes the sort
-            ' throw, and the catch below then replaces the whole export with the error line. The
-            ' comparison is on text, so the result follows time order only as far as the timestamp
-            ' text sorts that way.
-            _tmp_logfilecontent_unique.Sort(Function(x, y) (x.Substring(1, TimestampLengthComparer).CompareTo(y.Substring(1, TimestampLengthComparer))))
+            ' Each comparison reads the text before the first semicolon as a date in the current
+            ' culture and compares the dates. A line whose timestamp cannot be read sorts first,
+            ' by its text. If the sort throws, the catch below replaces the whole export with the
+            ' error line.
+            _tmp_logfilecontent_unique.Sort(Function(x, y) LogEntryTimestampCompare(x, y))
             ' The header is inserted after sorting so it stays the first line.
             _tmp_logfilecontent_unique.Insert(0, _consolidated_log_export_string)
         Catch ex As Exception
@@ -580,6 +575,15 @@ Module Code_Logfiles
         Form_CaltaTor.Audit_Export_Button.Enabled = True
 
     End Sub
+
+    Private Function LogEntryTimestampCompare(x As String, y As String) As Integer
+        Dim dx As DateTime = DateTime.MinValue
+        Dim dy As DateTime = DateTime.MinValue
+        If Not DateTime.TryParse(x.Split(";"c)(0), dx) Then dx = DateTime.MinValue
+        If Not DateTime.TryParse(y.Split(";"c)(0), dy) Then dy = DateTime.MinValue
+        If dx <> dy Then Return dx.CompareTo(dy)
+        Return String.CompareOrdinal(x, y)
+    End Function
 
 
 #End Region
