@@ -90,6 +90,8 @@ Module Code_Password
                     LastResult = False
                     StorageFolder_OK = False
                 End If
+            Else
+                LastResult = False
             End If
         End If
 
@@ -689,10 +691,11 @@ Module Code_Password
         Try
 
             Dim Md5ProviderCrypt As New System.Security.Cryptography.MD5CryptoServiceProvider()
-            Dim FileStream As New System.IO.FileStream(sFile, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read, 4096)
+            Using FileStream As New System.IO.FileStream(sFile, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read, 4096)
 
-            Md5ProviderCrypt.ComputeHash(FileStream)
-            FileStream.Close()
+                Md5ProviderCrypt.ComputeHash(FileStream)
+                FileStream.Close()
+            End Using
 
             'return the computed hash 
             Return BitConverter.ToString(Md5ProviderCrypt.Hash)
