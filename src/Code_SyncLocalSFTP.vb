@@ -197,7 +197,7 @@ Module Code_SyncLocalSFTP
                 getAllFolders_remote(_sftp, PathFileAbs_remote_Type2, Lst_Files_remote)
                 PathFileAbs_local_Type2 = _FragmentDirectory
                 FAC.GetStorageTypeAndNicePath(PathFileAbs_local_Type2, StorageType, _WorkspaceID)
-                SyncFilePath_local = IO.Path.Combine(PathFileAbs_local_Type2, FileName_SyncGlobal & FileExtension_Syncfile)
+                SyncFilePath_local = IO.Path.Combine(Replace(_FragmentDirectory, syncRoot, GlobalVariables.UploadDirectoryRoot), FileName_SyncGlobal & FileExtension_Syncfile)
                 ' A missing sync file is treated as a date 99 years back, so every existing file
                 ' counts as newer than the last sync.
                 If IO.File.Exists(SyncFilePath_local) Then FileDate_SyncGlobal_local = IO.File.GetLastWriteTime(SyncFilePath_local) Else FileDate_SyncGlobal_local = DateAdd(DateInterval.Year, -99, Now)
@@ -300,9 +300,10 @@ Module Code_SyncLocalSFTP
                                                             Dim dest As String = IO.Path.Combine(DirectoryName, FileName)
                                                             IO.File.Copy(PathFileAbs_local_destination, dest) 'copy file local to local
                                                         Catch ex As Exception
-                                                            ' If the copy fails, the error is swallowed and the
-                                                            ' download still goes ahead.
+                                                            ' If the copy fails, the download is skipped so the
+                                                            ' local file is kept.
                                                             StorageType = 1
+                                                            Continue For
                                                         End Try
                                                     End If
                                                     If SmartDownload(_sftp, PathFileAbs_local_destination, PathFileRel_remote) Then
@@ -339,7 +340,6 @@ Module Code_SyncLocalSFTP
                 StorageType = 1
             Finally
                 _sftp.Disconnect()
-                _sftp.Dispose()
             End Try
 
             ' get global SyncFile Type 2' local and remote SYNCed'
@@ -565,12 +565,13 @@ Module Code_SyncLocalSFTP
                 Dim PathFileRel_source As String = Replace(absPathFile_remote, root, String.Empty)
                 Dim PathFileRel_target As String = Replace(PathfileTarget, root, String.Empty)
                 Dim Resulttemp As Boolean = _sftp.MoveFile(PathFileRel_source, PathFileRel_target)
+                If Not Resulttemp Then Return False
                 DirectoryName = IO.Path.GetDirectoryName(absPathFile_remote)
                 _sftp.CurrentDirectory = DirectoryName
                 FileName = IO.Path.GetFileName(absPathFile_remote)
                 ' The source name and its sync marker are then deleted from the original folder.
                 ' An exception here returns False.
-                _sftp.DeleteFile(FileName)
+                If _sftp.FileExists(FileName) Then _sftp.DeleteFile(FileName)
                 FileName = FileName & FileExtension_Syncfile
                 _sftp.DeleteFile(FileName)
 
@@ -594,11 +595,12 @@ Module Code_SyncLocalSFTP
             End If
 
             Dim TimeNow As DateTime = Now
-            ' Now.ToString follows the current culture. Only spaces, colons and dots are removed,
-            ' and the resolution is one second.
+            ' Now.ToString follows the current culture. Spaces, colons, slashes and dots are
+            ' removed, and the resolution is one second.
             Dim TimeNowString As String = TimeNow.ToString
             TimeNowString = Replace(TimeNow.ToString, " ", String.Empty)
             TimeNowString = Replace(TimeNowString, ":", String.Empty)
+            TimeNowString = Replace(TimeNowString, "/", String.Empty)
             TimeNowString = Replace(TimeNowString, " ", String.Empty)
             TimeNowString = Replace(TimeNowString, ".", String.Empty)
             Try
@@ -614,9 +616,9 @@ Module Code_SyncLocalSFTP
                 IO.File.Move(absPathFile_lokal, PathfileTarget)
                 ' The trashed file gets the move time as its write time.
                 IO.File.SetLastWriteTime(PathfileTarget, TimeNow)
-                ' ChangeExtension swaps the data extension for the sync extension, and that path
-                ' is what FileNuke receives.
-                absPathFile_lokal = IO.Path.ChangeExtension(absPathFile_lokal, FileExtension_Syncfile)
+                ' The sync extension is appended to the data path, and that path is what
+                ' FileNuke receives.
+                absPathFile_lokal = absPathFile_lokal & FileExtension_Syncfile
                 PathfileTarget = IO.Path.ChangeExtension(PathfileTarget, FileExtension_Syncfile)
                 FileNuke(absPathFile_lokal, 2)
 
@@ -769,7 +771,7 @@ Module Code_SyncLocalSFTP
 
                     If Not param = String.Empty Then
                         If Not _sftp.DirectoryExists(param) Then _sftp.CreateDirectory(param)
-                        _sftp.CurrentDirectory = _sftp.CurrentDirectory & param
+                        _sftp.CurrentDirectory = _sftp.CurrentDirectory.TrimEnd("/"c) & "/" & param
                     End If
 
                 Next
@@ -951,7 +953,7 @@ Module Code_SyncLocalSFTP
             ' If these threads are different, it returns true.
             If LabelObject.InvokeRequired Then
                 Dim d As New SetLabelTextDelegate(AddressOf SetLabelText)
-                d.Invoke(LabelObject, Value)
+                LabelObject.Invoke(d, LabelObject, Value)
             Else
                 LabelObject.Text = Value
                 LabelObject.Refresh()
@@ -981,7 +983,7 @@ Module Code_SyncLocalSFTP
                 FileBareName = IO.Path.GetFileNameWithoutExtension(NewFileName)
                 fullfilepath = NewFileName
             End If
-            Do Until fileavailable = True And counter < maxcount
+            Do Until fileavailable = True Or counter >= maxcount
                 If IO.File.Exists(IO.Path.Combine(TargetPath, fullfilepath)) Then
                     counter = counter + 1
                     fullfilepath = FileBareName & " (" & counter.ToString & ")" & FileExt
