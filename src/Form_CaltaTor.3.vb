@@ -23,9 +23,8 @@ Partial Public Class Form_CaltaTor
     '--- commence helper events for FileOperations
     Private Sub Tv1_MouseClick(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles Tv1.MouseClick
         If e.Button = Windows.Forms.MouseButtons.Right Then
-            ' The menu position adds the control's Location to the click point. sender is used
-            ' late-bound, so it must expose Location.
-            ContextMenuStrip_Directory.Show(Tv1, sender.Location.X + e.X, sender.Location.Y + e.Y)
+            ' The menu is shown at the click point, which is already relative to Tv1.
+            ContextMenuStrip_Directory.Show(Tv1, e.X, e.Y)
         End If
     End Sub
 
@@ -103,9 +102,9 @@ Partial Public Class Form_CaltaTor
         ' The whole consolidated list is fetched with pattern "*" on every search and filtered
         ' locally. The rule number from the line above selects which consolidation is used.
         DocumentList = Code_Base.ConsolidatedFileList(intCaltaTorRule, True, "", False, "*", False)
-        ' Fewer than two characters gives no matches. The length is taken from the untrimmed text,
-        ' so " a" passes this check while its match string is just "a".
-        If Trim(FileSearch_TextBox.Text.Length) >= 2 Then
+        ' Fewer than two characters gives no matches. The length is taken from the trimmed match
+        ' string, so " a" does not pass this check.
+        If matchstring.Length >= 2 Then
             If Not (IsNothing(DocumentList)) Then
                 If DocumentList.Length > 0 Then
                     ' Both sides are lower-cased, so the match is a case-insensitive substring
@@ -391,8 +390,8 @@ Partial Public Class Form_CaltaTor
 #Region " User permissions and user information operations "
     Private Sub UserPrivilegesButton_Click(sender As System.Object, e As System.EventArgs) Handles UserPrivilegesButton.Click
         If Me.UserListView.SelectedItems.Count > 0 Then
-            ' The user key is read from the focused item's Tag, not from its displayed text.
-            Dim itemindex As Integer = Me.UserListView.FocusedItem.Index
+            ' The user key is read from the selected item's Tag, not from its displayed text.
+            Dim itemindex As Integer = Me.UserListView.SelectedItems(0).Index
             Dim strUserCheck As String = Me.UserListView.Items(itemindex).Tag
             UserPermissionsEdit(strUserCheck)
         End If
@@ -515,7 +514,7 @@ Partial Public Class Form_CaltaTor
 
     Private Sub DeleteUser_Button_Click(sender As System.Object, e As System.EventArgs) Handles DeleteUser_Button.Click
         If Me.UserListView.SelectedItems.Count > 0 Then
-            Dim itemindex As Integer = Me.UserListView.FocusedItem.Index
+            Dim itemindex As Integer = Me.UserListView.SelectedItems(0).Index
             Dim strUserCheck As String = Me.UserListView.Items(itemindex).Tag
             Dim retval As Boolean
             retval = UserDelete(strUserCheck, False)
