@@ -14,6 +14,7 @@ Public Class Form_FileHistory
         Dim workpath, oldfilename As String
         ' Entry 0 of WS_history_contentfiles is checked against the active document's path below,
         ' so list row n reads entry n+1. For example, the first row reads entry 1.
+        If ListView_Versions.FocusedItem Is Nothing Then Exit Sub
         Dim WS_FocusedItemIndex As Integer = ListView_Versions.FocusedItem.Index + 1   ' OldIndex von History Tab
         workpath = WS_history_contentfiles(WS_FocusedItemIndex)
 
