@@ -4,7 +4,7 @@ Public Class GlobalVariables
     ''' This is fixed once, on first access to the class, not per log entry. The format gives 12
     ''' digits, four each for year, two for month, day, hour and minute.
     ''' </summary>
-    Public Shared StartDateTime As String = Now.ToString("yyyyMMddhhmm")
+    Public Shared StartDateTime As String = Now.ToString("yyyyMMddHHmm")
     ''' <summary>
     ''' This is evaluated once, on first use of the class, and stays the same for the whole process.
     ''' If the call throws, the type initializer fails and every later access to GlobalVariables
