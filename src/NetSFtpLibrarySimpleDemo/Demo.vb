@@ -442,27 +442,34 @@ Partial Public Class Demo
         btnConnect.Enabled = False
 
         If btnConnect.Text = "Go" Then
-            SetStatus("Logging in...")
-            SetConnectGui(False)
+            Try
+                SetStatus("Logging in...")
+                SetConnectGui(False)
 
 
-            _sftp.HostAddress = txtHost.Text
-            _sftp.UserName = txtLogin.Text
-            _sftp.Password = txtPass.Text
-            _sftp.Port = Integer.Parse(txtPort.Text)
-            _sftp.OverwriteFiles = chkOverWrite.Checked
-            _sftp.OverwriteReadOnlyFiles = chkReadOnly.Checked
-            _sftp.SshKeyFile = txtPrivateKeyFile.Text
-            _sftp.SshPassphrase = txtPassphrase.Text
+                _sftp.HostAddress = txtHost.Text
+                _sftp.UserName = txtLogin.Text
+                _sftp.Password = txtPass.Text
+                _sftp.Port = Integer.Parse(txtPort.Text)
+                _sftp.OverwriteFiles = chkOverWrite.Checked
+                _sftp.OverwriteReadOnlyFiles = chkReadOnly.Checked
+                _sftp.SshKeyFile = txtPrivateKeyFile.Text
+                _sftp.SshPassphrase = txtPassphrase.Text
 
-            _sftp.Connect()
-            LoadDirectory(String.Empty)
-            btnConnect.Text = "Dispose"
+                _sftp.Connect()
+                LoadDirectory(String.Empty)
+                btnConnect.Text = "Dispose"
 
-            SetCommandGui(True)
+                SetCommandGui(True)
+            Catch ex As Exception
+                SetStatus(ex.Message)
+                SetConnectGui(True)
+            End Try
         Else
             _sftp.Disconnect()
             _sftp.Dispose()
+            _sftp = New SFTP
+            _sftp.EnableLogging()
 
             treeDir.Nodes.Clear()
             treeFiles.Nodes.Clear()
@@ -528,6 +535,10 @@ Partial Public Class Demo
             ' Any exception, including Integer.Parse failing on Port or a failed Connect, ends up
             ' here and returns False.
             Code_Base.SystemLog("SFTP Login Test failed:" & UserName & "@" & IP, True)
+            Try
+                _sftpCaltaTor_tmp.Disconnect()
+            Catch exDisconnect As Exception
+            End Try
             Return False
         End Try
 
@@ -564,8 +575,8 @@ Partial Public Class Demo
 
         Else
             Try
-                _sftpCaltaTor(1).Disconnect()
-                _sftpCaltaTor(1).Dispose()
+                _sftpCaltaTor(DriveNumber).Disconnect()
+                _sftpCaltaTor(DriveNumber).Dispose()
             Catch ex As Exception
                 Return 0  ' <- well done. Nothing can be done here.
             End Try
@@ -1152,7 +1163,7 @@ Partial Public Class Demo
     'Download a file
     Private Sub btnDownloadFile_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnDownloadFile.Click
         If treeFiles.SelectedNode Is Nothing Then
-            SetCommandGui(False)
+            SetCommandGui(True)
             Dim dlrslt As DialogResult = MessageBox.Show("Please select a file to download!")
             Return
         End If
@@ -1295,10 +1306,10 @@ Partial Public Class Demo
         allDirs.Reverse()
         For Each singleDir In allDirs
             pathStr = singleDir.ToString()
-            ' CurrentDirectory moves down only when CreateDirectory returns True. When it returns
-            ' False, the next segment is created in the current directory.
+            ' CurrentDirectory moves down when CreateDirectory returns True or the segment
+            ' already exists.
             BoolResult = _sftpCaltaTor(DriveNumber).CreateDirectory(pathStr)
-            If BoolResult Then
+            If BoolResult OrElse _sftpCaltaTor(DriveNumber).DirectoryExists(pathStr) Then
                 _sftpCaltaTor(DriveNumber).CurrentDirectory = _sftpCaltaTor(DriveNumber).CurrentDirectory + "/" + pathStr
             End If
 
@@ -1333,10 +1344,10 @@ Partial Public Class Demo
         For Each singleDir In allDirs
             pathStr = singleDir.ToString()
 
-            ' The same rule as in CaltaTor_SFTP_DirectoryCreate applies: descend only when
-            ' CreateDirectory returns True.
+            ' The same rule as in CaltaTor_SFTP_DirectoryCreate applies: descend when
+            ' CreateDirectory returns True or the segment already exists.
             BoolResult = sftpCaltaTor_ctrl.CreateDirectory(pathStr)
-            If BoolResult Then
+            If BoolResult OrElse sftpCaltaTor_ctrl.DirectoryExists(pathStr) Then
                 sftpCaltaTor_ctrl.CurrentDirectory = sftpCaltaTor_ctrl.CurrentDirectory + "/" + pathStr
             End If
 
