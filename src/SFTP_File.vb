@@ -426,8 +426,8 @@ Module SFTP_File
         'if mobile device offline then skip
         If Not Demo.CaltaTor_SFTP_AreWeOnline(DriveNumber, WorkspaceIndex) Then Return False
 
-        'we need to download file normally always as stream. But to use the standard function for compatibility reasons, we need to download it as text
-        Demo.CaltaTor_SFTP_DownloadFile(DriveNumber, SourcePathFile, DestinationPathFile)
+        'a move on the same drive is a rename of the remote path
+        Demo.CaltaTor_SFTP_RenameFile(DriveNumber, SourcePathFile, DestinationPathFile)
         Return True
 
     End Function
