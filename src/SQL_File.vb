@@ -115,6 +115,7 @@ Module SQL_File
             End Try
         Else
             errorflag = True
+            conn.Close()
         End If
         Return res
     End Function
@@ -150,7 +151,7 @@ Module SQL_File
 
         Path_ = SQL_SqlReadyFileName_ReplaceAndEscape(Path_)
 
-        SearchPattern = SQL_SqlReadyFileName_ReplaceAndEscape(SearchPattern)
+        SearchPattern = SQL_SqlReadyFileName_ReplaceAndEscape(SQL_SqlReadySearch_Replace(SearchPattern))
 
         ' Escapes the underscore so a folder such as "my_docs" matches only itself in LIKE. The
         ' search pattern appended after the slash keeps "_" and "%" as wildcards, e.g.
@@ -164,7 +165,7 @@ Module SQL_File
         Dim pathname_value As String
         If SearchPattern = String.Empty Then
             SQLcmd = "select count(id) from " & root & " where file_pathname = @pathname"
-            pathname_value = Path_
+            pathname_value = Replace(Path_, "\_", "_")
         Else
             SQLcmd = "select count(id) from " & root & " where file_pathname like @pathname"
             pathname_value = Path_ & "/" & SearchPattern
@@ -209,7 +210,8 @@ Module SQL_File
 
         ' Returns True without inserting when the folder already exists, so repeated calls do not
         ' add duplicate rows.
-        If FileAccessController_SQL_DirectoryExists(DriveNumber, PathFile, WorkspaceIndex) = True Then
+        Dim exists_error As Boolean
+        If FileAccessController_SQL_DirectoryExists(DriveNumber, PathFile, WorkspaceIndex) = True OrElse FileAccessController_SQL_FileExists(DriveNumber, PathFile, WorkspaceIndex, exists_error) = True Then
 
             Return True
 
@@ -300,6 +302,7 @@ Module SQL_File
 
         oldpath_trimed = SQL_SqlReadyFileName_ReplaceAndEscape(OldPathFile)
         newpath_trimed = SQL_SqlReadyFileName_ReplaceAndEscape(NewPathFile)
+        Dim newparent_trimed As String = SQL_SqlReadyFileName_ReplaceOnly(IO.Path.GetDirectoryName(newpath_trimed))
 
         Dim root = WS_SFTP_Root(WorkspaceIndex)
 
@@ -307,20 +310,22 @@ Module SQL_File
 
         ' Replaces the leading old path in every row in or below the old folder. Example: old
         ' "a/b", new "a/c" turns file_path "a/b/x" into "a/c" + "/x" = "a/c/x". TRIM(LEADING ...)
-        ' strips repeated leading copies of @oldpath, not only the first.
+        ' strips repeated leading copies of @oldpath, not only the first. The folder's own row
+        ' gets the parent of the new path as file_path.
         Dim SQLcmd As String = "update " & root & " set "
-        SQLcmd &= " file_path = CONCAT(@newpath,  TRIM(LEADING @oldpath FROM file_path) ) , "
+        SQLcmd &= " file_path = IF(file_pathname = @oldpath, @newparent, CONCAT(@newpath,  TRIM(LEADING @oldpath FROM file_path) )) , "
         ' MySQL applies single-table UPDATE assignments left to right, so file_pathname is already
         ' rewritten when this md5 is computed. Lookups elsewhere in this module compare
         ' ihelp_filepathnamesrvnr with the two Code_SyncMySQL hashes, so this expression has to
         ' keep producing one of those forms.
         SQLcmd &= " file_pathname = CONCAT(@newpath,  TRIM(LEADING @oldpath FROM file_pathname) ), "
         SQLcmd &= " ihelp_filepathnamesrvnr = upper(md5(concat(servernr,file_pathname) )) "
-        SQLcmd &= " where (file_path like @oldpathlike OR file_path = @oldpath)"
+        SQLcmd &= " where (file_path like @oldpathlike OR file_path = @oldpath OR file_pathname = @oldpath)"
         SQLcmd &= " and servernr=" & DriveNumber
 
         res = SQL_Handler_non_query(SQLcmd, DriveNumber, WorkspaceIndex,
                                     SQL_Parameter("@newpath", newpath_trimed),
+                                    SQL_Parameter("@newparent", newparent_trimed),
                                     SQL_Parameter("@oldpath", oldpath_trimed),
                                     SQL_Parameter("@oldpathlike", oldpath_trimed & "/%"))
         Return res
@@ -451,7 +456,7 @@ Module SQL_File
             pathname_value = Path_trimed & "/" & SearchPattern
         End If
         If SearchOption = SearchOption.AllDirectories Then
-            SQLcmd &= " AND file_path like @path"
+            SQLcmd &= " AND (file_path like @path OR file_path = @pathexact)"
             If Path_trimed = String.Empty Then
                 path_value = Path_trimed & "%" 'if path is empty and searchoption : all sql expression file_path like'%' 
             Else
@@ -465,7 +470,8 @@ Module SQL_File
 
         res = SQL_Handler_query(SQLcmd, DriveNumber, WorkspaceIndex, rd, conn,
                                 SQL_Parameter("@pathname", pathname_value),
-                                SQL_Parameter("@path", path_value))
+                                SQL_Parameter("@path", path_value),
+                                SQL_Parameter("@pathexact", Path_trimed))
         Try
             If res = True Then
                 Do While rd.Read()
@@ -521,6 +527,8 @@ Module SQL_File
             If Path_trimed <> String.Empty Then
                 If Right(Path_trimed, 1) <> "/" Then
                     Path_keystring = Path_trimed & "/"
+                Else
+                    Path_keystring = Path_trimed
                 End If
             End If
             If Path_keystring = String.Empty Then
@@ -566,7 +574,9 @@ Module SQL_File
                         End Select
 
                         rdpath = SmartPathCombine(formattedstring, rdpath)
-                        ResultList.Add(rdpath)
+                        If Not ResultList.Contains(rdpath) Then
+                            ResultList.Add(rdpath)
+                        End If
                     End If
                 Loop
                 Result = ResultList.ToArray
@@ -773,9 +783,14 @@ Module SQL_File
             End Using
 
         Catch ex As Exception
+            starttransfer = False
             Return False
         Finally
             conn.Close()
+            ' A failed or interrupted upload removes the partly written row again.
+            If starttransfer = False And nr_chunk > 0 Then
+                FileAccessController_SQL_FileDelete(DriveNumber, RemotePathFile, WorkspaceIndex)
+            End If
         End Try
         Return starttransfer
 
@@ -912,7 +927,7 @@ Module SQL_File
 
         hash_formatted = Code_SyncMySQL.SyncMySQL.T_SQL_md5_formatted(DriveNumber, RemoteRelPathFile)
         hash_notformatted = Code_SyncMySQL.SyncMySQL.T_SQL_md5_notformatted(DriveNumber, RemoteRelPathFile)
-        RemoteRelPathFile = SQL_SqlReadyFileName_ReplaceAndEscape(RemoteRelPathFile)
+        RemoteRelPathFile = SQL_SqlReadyFileName_ReplaceOnly(RemoteRelPathFile)
 
         'create connection to sqlserver
         ret_str = SQL_Handler_getConnection(DriveNumber, WorkspaceIndex, conn)
@@ -938,10 +953,11 @@ Module SQL_File
                 ' that before the second call copies the data.
                 ReDim filebuffer(rdbuffer.GetBytes(index, 0, Nothing, 0, Int32.MaxValue) - 1)
                 rdbuffer.GetBytes(index, 0, filebuffer, 0, filebuffer.Length)
-                Dim mywritestream As New IO.FileStream(filename, IO.FileMode.Create, IO.FileAccess.Write)
-                mywritestream.Write(filebuffer, 0, filebuffer.Length)
-                mywritestream.Dispose()
-                mywritestream.Close()
+                Using mywritestream As New IO.FileStream(filename, IO.FileMode.Create, IO.FileAccess.Write)
+                    mywritestream.Write(filebuffer, 0, filebuffer.Length)
+                    mywritestream.Dispose()
+                    mywritestream.Close()
+                End Using
             End If
             rdbuffer.Close()
         Catch ex As Exception
@@ -973,10 +989,10 @@ Module SQL_File
 
         file_name = IO.Path.GetFileName(DestinationPathFile)
         dir_path = IO.Path.GetDirectoryName(DestinationPathFile)
-        file_name = SQL_SqlReadyFileName_ReplaceAndEscape(file_name)
-        dir_path = SQL_SqlReadyFileName_ReplaceAndEscape(dir_path)
-        DestinationPathFile = SQL_SqlReadyFileName_ReplaceAndEscape(DestinationPathFile)
-        SourcePathFile = SQL_SqlReadyFileName_ReplaceAndEscape(SourcePathFile)
+        file_name = SQL_SqlReadyFileName_ReplaceOnly(file_name)
+        dir_path = SQL_SqlReadyFileName_ReplaceOnly(dir_path)
+        DestinationPathFile = SQL_SqlReadyFileName_ReplaceOnly(DestinationPathFile)
+        SourcePathFile = SQL_SqlReadyFileName_ReplaceOnly(SourcePathFile)
 
         ' Here the check runs on the cleaned paths, so a path made only of removed characters is
         ' rejected.
@@ -1020,10 +1036,10 @@ Module SQL_File
 
         file_name = IO.Path.GetFileName(DestinationPathFile)
         dir_path = IO.Path.GetDirectoryName(DestinationPathFile)
-        file_name = SQL_SqlReadyFileName_ReplaceAndEscape(file_name)
-        dir_path = SQL_SqlReadyFileName_ReplaceAndEscape(dir_path)
-        DestinationPathFile = SQL_SqlReadyFileName_ReplaceAndEscape(DestinationPathFile)
-        SourcePathFile = SQL_SqlReadyFileName_ReplaceAndEscape(SourcePathFile)
+        file_name = SQL_SqlReadyFileName_ReplaceOnly(file_name)
+        dir_path = SQL_SqlReadyFileName_ReplaceOnly(dir_path)
+        DestinationPathFile = SQL_SqlReadyFileName_ReplaceOnly(DestinationPathFile)
+        SourcePathFile = SQL_SqlReadyFileName_ReplaceOnly(SourcePathFile)
 
         If SQL_PlausibilityCheck(DestinationPathFile, drivenumber) = False Then Return False
         If SQL_PlausibilityCheck(SourcePathFile, drivenumber) = False Then Return False
