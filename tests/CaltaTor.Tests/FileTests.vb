@@ -479,6 +479,7 @@ Public Class FileTests
         ' The free version keeps the two newest versions of each file, each named with its version.
         Dim written = Directory.GetFiles(target, "*", SearchOption.AllDirectories).ToDictionary(Function(f) Path.GetFileName(f), Function(f) File.ReadAllText(f))
         Assert.Equal(3, written.Count)
+        Assert.Equal(3, Directory.GetFiles(Directory.GetDirectories(target).Single()).Length)
         Assert.Equal("plan, first", written("plan a Version 1.txt"))
         Assert.Equal("plan, second", written("plan a Version 2.txt"))
         Assert.Equal("plan b", written("plan b Version 1.txt"))
@@ -578,6 +579,7 @@ Public Class FileTests
         Assert.Equal("on the desk", File.ReadAllText(Path.Combine(desktop, "desk note.txt")))
         Assert.Empty(shown)
         Assert.Equal(3, written.Length)
+        Assert.Equal(2, Directory.GetFiles(Path.Combine(Directory.GetDirectories(desktop).Single(), "Desk Folder")).Length)
         Assert.Equal("inner one.txt", File.ReadAllText(written.Single(Function(f) Path.GetFileName(f).StartsWith("inner one"))))
         Assert.Equal("inner two.txt", File.ReadAllText(written.Single(Function(f) Path.GetFileName(f).StartsWith("inner two"))))
     End Sub
@@ -662,7 +664,7 @@ Public Class FileTests
 
     <Fact>
     Public Sub DeletingACheckedOutFileIsRefused()
-        MountedWithFiles("in use.txt", "busy", "idle file.txt", "idle")
+        MountedWithFiles("in use.txt", "busy", "idle file.txt", "idle", "in use", "begins the checked-out name")
         Opener()
         UI.AnswerBox("CaltaTor - Delete a file", "OK")
         Dim shown As List(Of String) = Nothing
@@ -676,10 +678,27 @@ Public Class FileTests
                End Sub)
         Assert.Equal(0, UI.Pending())
         Assert.Contains(UI.Seen, Function(s) s.Contains("The document is checked-out"))
-        Assert.Equal({"idle file.txt", "in use.txt"}, shown.OrderBy(Function(n) n).ToArray())
+        Assert.Equal({"idle file.txt", "in use", "in use.txt"}, shown.OrderBy(Function(n) n).ToArray())
         Dim store = Workspace.WS_CaltaTor_FragmentDirectory3(Workspace.Workspace_Current_Index)
         Assert.Equal(2, Directory.GetFiles(store, "in use.txt.CaltaTorxM*").Length)
+        ' A name that only begins the checked-out one is not checked out, so it is removed.
+        UI.AnswerBox("CaltaTor - Delete a file", "Yes")
+        shown = ListedAfterKey("in use", Keys.Delete)
+        Assert.Equal(0, UI.Pending())
+        Assert.Equal({"idle file.txt", "in use.txt"}, shown.OrderBy(Function(n) n).ToArray())
     End Sub
+
+    ''' <summary>Presses the key on the named top-folder file and lists the top folder again.</summary>
+    Private Shared Function ListedAfterKey(name As String, keyData As Keys) As List(Of String)
+        Dim shown As List(Of String) = Nothing
+        UI.Run(Sub()
+                   Details(name)
+                   Key("LstFiles_KeyUp", keyData)
+                   SelectRoot()
+                   shown = Listed()
+               End Sub)
+        Return shown
+    End Function
 
     <Fact>
     Public Sub RenamingToATakenNameAsksAgain()
@@ -690,13 +709,7 @@ Public Class FileTests
                       AnswerInput("CaltaTor - File rename", "third.txt")
                       UI.Click(f, "OK")
                   End Sub)
-        Dim shown As List(Of String) = Nothing
-        UI.Run(Sub()
-                   Details("first.txt")
-                   Key("LstFiles_KeyUp", Keys.F2)
-                   SelectRoot()
-                   shown = Listed()
-               End Sub)
+        Dim shown = ListedAfterKey("first.txt", Keys.F2)
         Assert.Equal(0, UI.Pending())
         Assert.Equal({"second.txt", "third.txt"}, shown.OrderBy(Function(n) n).ToArray())
     End Sub

@@ -50,13 +50,23 @@ Public Class RealProgramTests
 
     <Fact>
     Public Sub ASecondCaltaTorIsRefused()
+        SecondCaltaTorEndsAfterItsExitQuestion("^Yes$")
+    End Sub
+
+    <Fact>
+    Public Sub ASecondCaltaTorEndsAlsoWhenItsExitQuestionIsAnsweredNo()
+        SecondCaltaTorEndsAfterItsExitQuestion("^No$")
+    End Sub
+
+    ''' <summary>Starts a second CaltaTor beside a first one and gives the answer to its exit question; only the second may end.</summary>
+    Private Shared Sub SecondCaltaTorEndsAfterItsExitQuestion(ByVal answer As String)
         Using first As New RealProgram(RealProgram.NewHome())
             first.Window("Setup a username")
             Using second As New RealProgram(RealProgram.NewHome())
                 second.Window("Multiple Instances of CaltaTor detected")
                 second.Click("^OK$")
                 second.Window("^Exit CaltaTor$")
-                second.Click("^Yes$")
+                second.Click(answer)
                 Assert.True(second.Program.WaitForExit(20000), "the second CaltaTor still runs")
             End Using
             Assert.False(first.Program.HasExited)

@@ -231,6 +231,14 @@ Public Class SftpTests
         File.SetLastWriteTime(late, Now.AddMinutes(1))
         Sync()
         Assert.Equal("from elsewhere", File.ReadAllText(Path.Combine(local(2), "late.txt.CaltaTorxMA")))
+        ' A part deleted here since the last sync goes to the server's trash instead of coming down again.
+        Dim gone = Directory.GetFiles(local(1), "plan.txt.CaltaTorxM?").First()
+        Dim served = Sftp.OnServer(1, root & "\" & Path.GetFileName(gone))
+        File.SetLastWriteTime(served, Now.AddMinutes(-1))
+        File.Delete(gone)
+        Sync()
+        Assert.False(File.Exists(gone))
+        Assert.False(File.Exists(served))
     End Sub
 
     ''' <summary>The Sync button; waits until each server's label says its sync is done.</summary>
