@@ -1,6 +1,6 @@
 ' A stand-in for the WMI classes of System.Management, answering from this machine.
 ' Written for CaltaTor under Mono, whose System.Management throws NotImplementedException
-' at New ManagementClass(...). Only what CaltaTor calls is declared (src/Code_Base.5.vb):
+' at New ManagementClass(...). Only what CaltaTor calls is declared (src/Code_Base.CheckedOutListAuditAndConsistency.vb):
 '   New ManagementClass("Win32_NetworkAdapterConfiguration").GetInstances(): one object per
 '     non-loopback adapter with a MAC, mo("IPEnabled") and mo("MacAddress") ("00:1A:2B:3C:4D:5E").
 '   New ManagementClass("Win32_Processor").GetInstances(): one object whose
