@@ -567,7 +567,7 @@ Partial Module Code_Base
     Public Function StatusFileCheckedOut(relDocumentPathFilename As String) As String
 
         'returns the name of the computer which checkedOut the file
-        Dim _checkFileOut, _Dir1, _Dir2, _Dir3 As String
+        Dim _checkFileOut, _Dir2, _Dir3 As String
         Dim encryptedstring As String = String.Empty
         Dim returnvalue As String = String.Empty
         _checkFileOut = String.Empty
@@ -581,13 +581,12 @@ Partial Module Code_Base
             End Try
 
         Else
-            ' Despite its name, _Dir1 holds the drive 2 path and _Dir2 the drive 3 path.
-            _Dir1 = Replace(_checkFileOut, CaltaTorDirectory1, CaltaTorDirectory2)
+            _Dir2 = Replace(_checkFileOut, CaltaTorDirectory1, CaltaTorDirectory2)
 
-            If FAC.FileAccessController_FileExists(_Dir1, False, Workspace_Current_Index) Then
+            If FAC.FileAccessController_FileExists(_Dir2, False, Workspace_Current_Index) Then
                 'is locked on dir2
                 Try
-                    returnvalue = FAC.FileAccessController_TextFileReader(_Dir1, Workspace_Current_Index)
+                    returnvalue = FAC.FileAccessController_TextFileReader(_Dir2, Workspace_Current_Index)
                 Catch ex As Exception
                 End Try
             Else
@@ -595,18 +594,18 @@ Partial Module Code_Base
                 ' This Replace compares as text and ignores case. The Replace calls that build
                 ' lock paths in CheckOutDocumentLowLevel compare binary, so there the path must
                 ' match the casing of the CaltaTorDirectory values exactly.
-                _Dir2 = Replace(_Dir1, CaltaTorDirectory2, CaltaTorDirectory3, , , CompareMethod.Text)
-                If FAC.FileAccessController_FileExists(_Dir2, False, Workspace_Current_Index) Then
+                _Dir3 = Replace(_Dir2, CaltaTorDirectory2, CaltaTorDirectory3, , , CompareMethod.Text)
+                If FAC.FileAccessController_FileExists(_Dir3, False, Workspace_Current_Index) Then
                     'is locked on dir3
                     Try
-                        returnvalue = FAC.FileAccessController_TextFileReader(_Dir2, Workspace_Current_Index)
+                        returnvalue = FAC.FileAccessController_TextFileReader(_Dir3, Workspace_Current_Index)
                     Catch ex As Exception
                     End Try
 
                 Else
-                    ' _Dir3 is never assigned, so Nothing comes back when no drive holds a lock
-                    ' file. Callers test IsNot Nothing, so Nothing means not checked out.
-                    Return _Dir3 ' not checked out
+                    ' Nothing comes back when no drive holds a lock file. Callers test IsNot
+                    ' Nothing, so Nothing means not checked out.
+                    Return Nothing ' not checked out
                 End If
             End If
 
