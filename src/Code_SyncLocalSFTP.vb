@@ -132,13 +132,13 @@ Module Code_SyncLocalSFTP
             Dim PathFileAbs_remote_Type2 As String
             Dim FileDate_remote As DateTime
             Dim FileDate_local As DateTime
-            Dim fileSizeInKbytes_local As Double
-            Dim fileSizeInKbytes_remote As Double
+            Dim fileSizeInBytes_local As Double
+            Dim fileSizeInBytes_remote As Double
             Dim FileDate_SyncGlobal_remote As DateTime
             Dim FileDate_SyncGlobal_local As DateTime
             Dim FileDate_Syncfile_remote As DateTime
             Dim FileDate_Syncfile_local As DateTime
-            Dim FileDate_lokal As DateTime
+            Dim FileDate_remoteListing As DateTime
             Dim PathFileAbs_local_destination As String
             Dim PathFileRel_remote As String
             Dim DirectoryName_local As String
@@ -228,13 +228,11 @@ Module Code_SyncLocalSFTP
                             ' local destination file exists".
                             FileStatus_local = True
 
-                            ' Despite its name, FileDate_lokal holds the remote file's
-                            ' modification time from the directory listing.
-                            FileDate_lokal = entry.files_remote.Modified
+                            ' The remote file's modification time from the directory listing.
+                            FileDate_remoteListing = entry.files_remote.Modified
                             ' SizeInBytes is compared against FileInfo.Length, which is also in
-                            ' bytes, so the size check is an exact byte match in spite of the
-                            ' Kbytes names.
-                            fileSizeInKbytes_remote = entry.files_remote.SizeInBytes
+                            ' bytes, so the size check is an exact byte match.
+                            fileSizeInBytes_remote = entry.files_remote.SizeInBytes
                             ' Maps the remote path to a local one by replacing the remote root
                             ' text with the fragment directory. For example, with root "/ws" and
                             ' fragment directory "D:\F\SYNC1", the entry "/ws\a.x" becomes
@@ -251,10 +249,10 @@ Module Code_SyncLocalSFTP
                             If FileStatus Then ' target file exists local
                                 Dim FileInfo As IO.FileInfo = New IO.FileInfo(PathFileAbs_local_destination)
                                 FileDate_local = FileInfo.LastWriteTime
-                                fileSizeInKbytes_local = FileInfo.Length
+                                fileSizeInBytes_local = FileInfo.Length
                             Else ' target file does not exist already
                                 FileDate_local = Nothing
-                                fileSizeInKbytes_local = Nothing
+                                fileSizeInBytes_local = Nothing
                             End If
 
                             SyncFilePath_local = PathFileAbs_local_destination & FileExtension_Syncfile
@@ -265,7 +263,7 @@ Module Code_SyncLocalSFTP
                                     ' Seconds of local time minus remote time. Differences from -1
                                     ' to 1 count as equal and do nothing. For example, remote
                                     ' 10:00:00 and local 10:00:05 give 5, which means upload.
-                                    I_time = DateDiff(DateInterval.Second, FileDate_lokal, FileDate_local)
+                                    I_time = DateDiff(DateInterval.Second, FileDate_remoteListing, FileDate_local)
                                     Select Case I_time
                                         Case Is > 1 ' local newer: upload to remote
                                             If SmartUpload(_sftp, PathFileAbs_local_destination, PathFileRel_remote) Then
@@ -284,7 +282,7 @@ Module Code_SyncLocalSFTP
                                                 ' one and the byte sizes match. In that case the
                                                 ' newer remote date alone does not trigger a
                                                 ' download.
-                                                If I_time_global <= 3 And fileSizeInKbytes_local = fileSizeInKbytes_remote Then
+                                                If I_time_global <= 3 And fileSizeInBytes_local = fileSizeInBytes_remote Then
                                                     'this file is already in sync. Move on, nothing to to here.
                                                 Else
                                                     ' A local file written more than 3 seconds after its
@@ -319,7 +317,7 @@ Module Code_SyncLocalSFTP
                                     ' at the last sync and has since been deleted locally, so the
                                     ' remote copy goes to the trash. Within 1 second nothing
                                     ' happens.
-                                    I_time = DateDiff(DateInterval.Second, FileDate_SyncGlobal_local, FileDate_lokal)
+                                    I_time = DateDiff(DateInterval.Second, FileDate_SyncGlobal_local, FileDate_remoteListing)
                                     Select Case I_time
                                         Case Is > 1 'remote file is newer than the last global sync: download to local
                                             If SmartDownload(_sftp, PathFileAbs_local_destination, PathFileRel_remote) Then
@@ -387,7 +385,7 @@ Module Code_SyncLocalSFTP
                                 FileStatus_local = True
                                 FileDate_remote = SmartGetFileDate(_sftp, PathFileAbs_remote, failuerFlag)
                                 If failuerFlag Then FileStatus = True
-                                fileSizeInKbytes_remote = SmartGetFileSize(_sftp, PathFileAbs_remote, failuerFlag)
+                                fileSizeInBytes_remote = SmartGetFileSize(_sftp, PathFileAbs_remote, failuerFlag)
                                 If failuerFlag Then FileStatus = True
                                 FileDate_Syncfile_remote = SmartGetFileDate(_sftp, SyncFilePath_remote, failuerFlag)
                             Else
@@ -400,7 +398,7 @@ Module Code_SyncLocalSFTP
                                 FileStatus = True
                                 Dim lokale_datei As New IO.FileInfo(entry)
                                 FileDate_local = lokale_datei.LastWriteTime
-                                fileSizeInKbytes_local = lokale_datei.Length
+                                fileSizeInBytes_local = lokale_datei.Length
                                 FileExtension = IO.Path.GetExtension(entry)
                                 SyncFilePath_local = entry & FileExtension_Syncfile
                                 If IO.File.Exists(SyncFilePath_local) Then FileDate_Syncfile_local = IO.File.GetLastWriteTime(SyncFilePath_local) Else FileDate_Syncfile_local = DateAdd(DateInterval.Year, -99, Now)
@@ -427,7 +425,7 @@ Module Code_SyncLocalSFTP
                                                 FileDate_Syncfile_remote = SmartGetFileDate(_sftp, SyncFilePath_remote, FileStatus) 'to get current filedatefrom remote
                                                 I_time_global = DateDiff(DateInterval.Second, FileDate_Syncfile_local, FileDate_Syncfile_remote)
                                                 If Not FileStatus Then
-                                                    If I_time_global <= 3 And fileSizeInKbytes_local = fileSizeInKbytes_remote Then
+                                                    If I_time_global <= 3 And fileSizeInBytes_local = fileSizeInBytes_remote Then
                                                         ' see if sync file is changed an if not verify FileSize with remote filesize -> if faulty -> replace local file by downloading from remote.
                                                     Else
                                                         If SmartDownload(_sftp, entry, PathFileAbs_remote) Then UpdateSyncFileOnBothSides(_sftp, SyncFilePath_local, SyncFilePath_remote)
