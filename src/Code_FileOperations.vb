@@ -2675,7 +2675,7 @@ ExitCreateMetadata:
         Dim fileBitmap As Bitmap
         Dim info As Integer = 5
         Dim infopanelId As Integer
-        Dim filesize_counted As Integer
+        Dim RuleNumber As Integer
         Dim itm5 As ListViewItem
         Dim retVal As String
         Dim localNotWS As String
@@ -2717,7 +2717,7 @@ ExitCreateMetadata:
 
         ' Slow mode, with the info panel shown, applies when a refresh is forced or the cached
         ' list misses.
-        If ForceCacheUpdate = True Or ConsolidatedFileListCacheHit(filesize_counted, False, localNotWS, False, "*", False) = False Then
+        If ForceCacheUpdate = True Or ConsolidatedFileListCacheHit(RuleNumber, False, localNotWS, False, "*", False) = False Then
             slowMode = True
             Try
                 infopanelId = Form_InformationPanelSmall.InfoMiniPanel("Fetching Files", "", False, False, True, True, True)
@@ -2727,11 +2727,11 @@ ExitCreateMetadata:
 
         Form_CaltaTor.LstFiles.SmallImageList = Form_CaltaTor.ImageList_doc_extensions
         Form_CaltaTor.LstFiles.LargeImageList = Form_CaltaTor.ImageList_doc_extensions
-        filesize_counted = GetRuleNumberForFileListConsolidation()
+        RuleNumber = GetRuleNumberForFileListConsolidation()
 
         Form_CaltaTor.ActiveDirectoryFile.Text = localNotWS
 
-        filepaths = ConsolidatedFileList(filesize_counted, False, localNotWS, False, "*", ForceCacheUpdate)
+        filepaths = ConsolidatedFileList(RuleNumber, False, localNotWS, False, "*", ForceCacheUpdate)
 
         Try
 
