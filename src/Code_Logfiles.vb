@@ -577,10 +577,10 @@ Module Code_Logfiles
     End Sub
 
     Private Function LogEntryTimestampCompare(x As String, y As String) As Integer
-        Dim dx As DateTime = DateTime.MinValue
-        Dim dy As DateTime = DateTime.MinValue
-        If Not DateTime.TryParse(x.Split(";"c)(0), dx) Then dx = DateTime.MinValue
-        If Not DateTime.TryParse(y.Split(";"c)(0), dy) Then dy = DateTime.MinValue
+        Dim dx, dy As DateTime
+        ' TryParse leaves DateTime.MinValue where the text is no date.
+        DateTime.TryParse(x.Split(";"c)(0), dx)
+        DateTime.TryParse(y.Split(";"c)(0), dy)
         If dx <> dy Then Return dx.CompareTo(dy)
         Return String.CompareOrdinal(x, y)
     End Function

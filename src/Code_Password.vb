@@ -694,7 +694,6 @@ Module Code_Password
             Using FileStream As New System.IO.FileStream(sFile, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read, 4096)
 
                 Md5ProviderCrypt.ComputeHash(FileStream)
-                FileStream.Close()
             End Using
 
             'return the computed hash 

@@ -955,8 +955,6 @@ Module SQL_File
                 rdbuffer.GetBytes(index, 0, filebuffer, 0, filebuffer.Length)
                 Using mywritestream As New IO.FileStream(filename, IO.FileMode.Create, IO.FileAccess.Write)
                     mywritestream.Write(filebuffer, 0, filebuffer.Length)
-                    mywritestream.Dispose()
-                    mywritestream.Close()
                 End Using
             End If
             rdbuffer.Close()
