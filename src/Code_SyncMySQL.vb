@@ -95,8 +95,8 @@ Module Code_SyncMySQL
 
     ''' <summary>
     ''' Copies the file to a second path in the same directory and starts a thread that uploads
-    ''' that copy rather than the original. This sub returns as soon as the thread starts and
-    ''' gives no upload result.
+    ''' that copy rather than the original and deletes it once read. This sub returns as soon as
+    ''' the thread starts and gives no upload result.
     ''' </summary>
     Public Sub Thread_UploadToMySQL(ByVal ServerNr As Integer, ByVal WorkspaceID As String, ByVal AbsoluteLocalPathFile As String, ByVal remotePathFile As String)
         Dim StorageType As FileSystemCommandType
@@ -215,6 +215,8 @@ Module Code_SyncMySQL
                 ' server stays untouched.
                 liRetCode = 1
                 Exit Sub
+            Finally
+                FileNuke(AbsoluteLocalPathFile_physical, 2)
             End Try
 
             Try
@@ -229,6 +231,9 @@ Module Code_SyncMySQL
 
 
                 cmd.Connection = con
+                ' The delete and the insert form one transaction: a failed insert keeps the
+                ' earlier copy, because closing the connection rolls the delete back.
+                cmd.Transaction = con.BeginTransaction()
 
                 isrvx = 2
                 fileName = System.IO.Path.GetFileName(tstr)
@@ -245,8 +250,7 @@ Module Code_SyncMySQL
 
                 Dim SQL As String
                 ' Deleting first leaves at most one row per storage number and path key after
-                ' a successful insert. If the insert then fails, the earlier copy is already
-                ' gone.
+                ' a successful insert.
                 SQL = "delete from workspaces." & WS_SFTP_Root(_WorkspaceID) & " where servernr =" & _StorageNr
                 SQL = SQL & " AND ihelp_filepathnamesrvnr = '" & filepathmd5 & "'"
                 cmd.CommandText = SQL
@@ -270,9 +274,11 @@ Module Code_SyncMySQL
                 cmd.Parameters.AddWithValue("@servernr", _StorageNr)
                 cmd.Parameters.AddWithValue("@ihelp_filepathnameservernr", filepathmd5)
                 cmd.ExecuteNonQuery()
+                cmd.Transaction.Commit()
 
             Catch ex As Exception
                 liRetCode = isrvx
+                SystemLog(ex.Message & " upload stage " & liRetCode, True)
 
             Finally
                 ' Runs on success and failure alike. With Pooling=True, Close returns the
@@ -345,7 +351,6 @@ Module Code_SyncMySQL
                 con.Open()
 
                 cmd.CommandText = ("SELECT filecontent FROM files WHERE filepathname='" & AbsoluteLocalPathFile & "'")
-                cmd.CommandText = "SELECT filecontent FROM files WHERE filesize=4711"
 
 
                 cmd.Connection = con
