@@ -35,10 +35,10 @@ Module FAC
 
     ''' <summary>
     ''' Counts how many of the three fragment directories contain relPath, giving 0 to 3. If any
-    ''' drive is not ready, nothing is checked and 0 is returned, so 0 alone does not mean the
-    ''' directory is missing.
+    ''' drive is not ready, nothing is checked, 0 is returned and errorflag is set, so 0 alone does
+    ''' not mean the directory is missing.
     ''' </summary>
-    Public Function FileAccessController_DirectoryExistsInCaltaTor(ByVal relPath As String, WorkspaceIndex As Int32, ByVal errorflag As Boolean) As Integer
+    Public Function FileAccessController_DirectoryExistsInCaltaTor(ByVal relPath As String, WorkspaceIndex As Int32, ByRef errorflag As Boolean) As Integer
         Dim dr1, dr2, dr3 As Boolean
         Dim DirCountCaltaTor As Integer = 0
         dr1 = DriveReady_(Workspace.WS_CaltaTor_FragmentDirectory1(WorkspaceIndex), WorkspaceIndex)
@@ -232,7 +232,7 @@ Module FAC
             Try
                 DirectoriesArray = System.IO.Directory.GetDirectories(PathFile, SearchPattern, SearchOption)
             Catch ex As Exception
-                DirectoriesArray = New String(0) {}
+                DirectoriesArray = New String(-1) {}
             End Try
             Return DirectoriesArray
         Else
@@ -289,7 +289,7 @@ Module FAC
                 ' SQL renames stay on one drive. A source and target on different fragment
                 ' directories fall through to False, as does any mix of local and SQL.
                 If DriveNumberDestination = DriveNumberSource Then
-                    Return SQL_File.FileAccessController_SQL_FileRename(DriveNumberDestination, OldPathFile, NewPathFile, WorkspaceIndex)
+                    Return SQL_File.FileAccessController_SQL_FileRename(DriveNumberDestination, S, D, WorkspaceIndex)
                 End If
             End If
         End If
@@ -620,9 +620,12 @@ Module FAC
             sftpdestination = True
         End If
 
-        ' Any pair without SFTP is moved with File.Move on the original paths. Moves that involve
-        ' SFTP do nothing. Errors are logged, not thrown.
-        If sftpsource = False And sftpdestination = False Then
+        ' A pair within one SQL drive moves the row; any other pair with SQL, or with SFTP, does
+        ' nothing. Any other pair is moved with File.Move on the original paths. Errors are
+        ' logged, not thrown.
+        If FsControllerFileSystemCommandTypeSource = FileSystemCommandType.CaltaTorSQL Or FsControllerFileSystemCommandTypeDestination = FileSystemCommandType.CaltaTorSQL Then
+            If FsControllerFileSystemCommandTypeSource = FsControllerFileSystemCommandTypeDestination And DriveNumberSource = DriveNumberDestination Then SQL_File.FileAccessController_SQL_FileMove(DriveNumberSource, S, D, WorkspaceIndex)
+        ElseIf sftpsource = False And sftpdestination = False Then
             Try
                 System.IO.File.Move(SourcePathFile, DestinationPathFile)
             Catch ex As Exception
