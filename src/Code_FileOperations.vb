@@ -311,7 +311,7 @@ Public Module Code_FileOperations
     End Function
 
     Public Function ChecksumRead(Pathfile As String) As Boolean
-        Dim readChecksum As Boolean = ""
+        Dim readChecksum As Boolean = False
         Return readChecksum
     End Function
 
@@ -903,6 +903,7 @@ Public Module Code_FileOperations
     ''' <summary>
     ''' Tests the three drives in order and sets the per-drive and dashboard bullets. The helper
     ''' reports 2 for good, 1 for slow and 0 for offline, and the dashboard keeps the worst drive.
+    ''' Returns True only when all three drives answered.
     ''' </summary>
     Public Function GetSetCaltaTorDriveStatistics(showInfoPanel As Boolean, DoItQuickAndDirty As Boolean) As Boolean
         Dim retval As Boolean = True
@@ -931,9 +932,11 @@ Public Module Code_FileOperations
 
         Dim doneMessage As String
         Dim Status As Integer
+        Dim allAnswered As Boolean
 
         If showInfoPanel Then Form_InformationPanelSmall.InfoMiniPanel("Drive 1", "...", True, False, True, True, False)
         retval = GetSetCaltaTorDriveStatistics_Helper(GlobalVariables.CaltaTorDirectory1, 1, showInfoPanel, Status, DoItQuickAndDirty)
+        allAnswered = retval
         SpeedStatusD = Status
         OnlineStatus = Status
         If showInfoPanel Then
@@ -943,6 +946,7 @@ Public Module Code_FileOperations
         End If
 
         retval = GetSetCaltaTorDriveStatistics_Helper(GlobalVariables.CaltaTorDirectory2, 2, showInfoPanel, Status, DoItQuickAndDirty)
+        allAnswered = allAnswered And retval
         ' Drive 2 may lower the combined value but never raise it.
         Select Case Status 'worst pic
             Case 0
@@ -963,6 +967,7 @@ Public Module Code_FileOperations
         End If
 
         retval = GetSetCaltaTorDriveStatistics_Helper(GlobalVariables.CaltaTorDirectory3, 3, showInfoPanel, Status, DoItQuickAndDirty)
+        allAnswered = allAnswered And retval
         Select Case Status 'worst pic
             Case 0
                 SpeedStatusD = 0
@@ -1020,7 +1025,7 @@ Public Module Code_FileOperations
 
         ' The global warning icon appears when the combined online level is 0.
         If OnlineStatus = 0 Then ExplosionON() Else ExplosionOFF()
-        Return retval
+        Return allAnswered
     End Function
 
     ''' <summary>
