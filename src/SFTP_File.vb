@@ -527,10 +527,11 @@ Module SFTP_File
 
     ''' <summary>
     ''' This passes through the integer result from Demo for the given workspace. login True logs in
-    ''' and False logs out.
+    ''' and False logs out. A login that reaches fewer than all three servers sets ErrorSet.
     ''' </summary>
     Function SFTP_LoginLogout(ByVal login As Boolean, ByVal Workspace_Index As Integer, ByRef ErrorSet As Boolean) As Integer
         SFTP_LoginLogout = Demo.CaltaTor_SFTP_LoginLogout(login, Workspace_Index)
+        If login Then ErrorSet = (SFTP_LoginLogout < 3)
     End Function
 
     Function SFTP_CancelTransfer(ByVal DriveNumber As Integer, ByVal WorkspaceIndex As Integer) As Boolean
