@@ -141,7 +141,7 @@ Public Class HostedStorageTests
     Public Sub FolderJobsOnAHostedWorkspaceLandInTheTable()
         Dim folder As String = Nothing
         Dim root = HostedStorage.Begin(folder)
-        HostedStorage.CreateAndMount(root, folder)
+        Dim slot = HostedStorage.CreateAndMount(root, folder)
         For Each name In {"Docs", "Inbox"}
             Directory.CreateDirectory(Path.Combine(folder, name))
             File.WriteAllText(Path.Combine(folder, name, name.ToLower() & ".txt"), "in " & name)
@@ -161,6 +161,20 @@ Public Class HostedStorageTests
         Assert.Equal("Docs,Inbox", folders)
         Assert.Equal({"1|Docs", "1|Inbox", "2|Docs", "2|Inbox", "3|Docs", "3|Inbox"}, HostedStorage.Rows(root, folderRows))
         Assert.Equal(12, HostedStorage.Rows(root, "file_path = 'Docs'").Count)
+
+        ' While the second storage place refuses its login, moving Inbox into Docs is refused and
+        ' nothing moves.
+        UI.AnswerBox("CaltaTor - Move a Folder", "OK")
+        UI.Run(Sub()
+                   Workspace.WS_sftp_Password2(slot) = "not the password"
+                   Code_FileOperations.TreeZoom_Folder("Inbox")
+                   Program.MainForm.CutFolder_ToolStripMenuItem.PerformClick()
+                   Code_FileOperations.TreeZoom_Folder("Docs")
+                   Program.MainForm.PasteFolder_ToolStripMenuItem.PerformClick()
+                   Workspace.WS_sftp_Password2(slot) = "pw_caltator_sql2"
+               End Sub)
+        Assert.Contains(UI.Seen, Function(s) s.Contains("Failed to reach server."))
+        Assert.Equal(12, HostedStorage.Rows(root, "file_path = 'Inbox'").Count)
 
         ' Rename Docs to Papers, then move Inbox into Papers.
         HostedStorage.AnswerInput("CaltaTor - Folder rename", "Papers")
@@ -238,6 +252,8 @@ Public Class HostedStorageTests
         Assert.StartsWith(before, File.ReadAllText(snapshot))
         HostedStorage.WaitFor(uploaded)
         Assert.Contains(";Audit check;plan.txt", copies()(0))
+        ' Each upload reads a copy of the log (a random upper-case name beside it) and deletes it.
+        Assert.DoesNotContain(Directory.GetFiles(GlobalVariables.CaltaTorLocalTempWorkingDirectory), Function(f) Text.RegularExpressions.Regex.IsMatch(Path.GetFileName(f), "^[A-Z0-9]{25,}$"))
     End Sub
 
     <Fact>

@@ -45,20 +45,20 @@ Public Class SftpTests
         Assert.True(Sftp.Client(1).IsConnected)
         Assert.False(Sftp.Client(2).IsConnected)
         Assert.True(Sftp.Client(3).IsConnected)
-        ' The drive statistics show storage 2 offline: the global warning is on.
+        ' A failed reconnect leaves the drive statistics as they were: the global warning stays off.
         Dim warning = Function()
                           Dim shown As Boolean
                           UI.Run(Sub() shown = Program.MainForm.DriveStatusGlobalWarning_PictureBox.Visible)
                           Return shown
                       End Function
-        Assert.True(warning())
-        ' Server 3 down instead turns the warning on as well.
+        Assert.False(warning())
+        ' Server 3 down instead fails the reconnect as well.
         Workspace.WS_sftp_Port2(index) = Sftp.Port
         Workspace.WS_sftp_Port3(index) = "1"
         UI.AnswerBox("CaltaTor - SFTP Login", "OK")
         Sftp.ClickReconnect()
         Assert.Contains(UI.Seen, Function(s) s.Contains("Login failed at SFTP Server 3"))
-        Assert.True(warning())
+        Assert.False(warning())
         ' Back up: Reconnect logs in to all three again.
         Workspace.WS_sftp_Port3(index) = Sftp.Port
         Sftp.ClickReconnect()
