@@ -620,9 +620,9 @@ Module FAC
             sftpdestination = True
         End If
 
-        ' A pair within one SQL drive moves the row; any other pair with SQL, or with SFTP, does
-        ' nothing. Any other pair is moved with File.Move on the original paths. Errors are
-        ' logged, not thrown.
+        ' A pair within one SQL drive moves its row, and other pairs with SQL or SFTP do nothing.
+        ' All remaining pairs are moved with File.Move on the original paths. Errors are logged,
+        ' not thrown.
         If FsControllerFileSystemCommandTypeSource = FileSystemCommandType.CaltaTorSQL Or FsControllerFileSystemCommandTypeDestination = FileSystemCommandType.CaltaTorSQL Then
             If FsControllerFileSystemCommandTypeSource = FsControllerFileSystemCommandTypeDestination And DriveNumberSource = DriveNumberDestination Then SQL_File.FileAccessController_SQL_FileMove(DriveNumberSource, S, D, WorkspaceIndex)
         ElseIf sftpsource = False And sftpdestination = False Then
